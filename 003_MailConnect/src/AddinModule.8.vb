@@ -1,0 +1,590 @@
+Imports Microsoft.Win32
+Imports DocuWare.Platform.ServerClient
+Imports AddinExpress.MSO
+Imports Microsoft.Office.Interop
+Imports MailConnect.myDocuWare
+
+Partial Public Class AddinModule
+    Inherits ADXAddinModule
+
+#Region "Designer Support"
+#End Region
+#Region "Building Index"
+    ''' <summary>
+    ''' Fills every configured field from a mail property, a fixed value or nothing, then lets
+    ''' subject and body keys overwrite or add fields. Returns False only when the first loop fails;
+    ''' key extraction errors are caught inside.
+    ''' </summary>
+    Private Function BuildIndex() As Boolean
+        Try
+            Dim DoneXEvents As Integer = 0
+            For Each i As DocuWareField In _currentConfig.myFields
+                cLogger.log(i._FieldName)
+                ' With _KeepValues off, each field starts empty, so a field with no source ends up
+                ' blank instead of keeping the previous mail's value.
+                If _currentConfig._KeepValues = False Then i._FieldValue = ""
+                ' Sent mail uses the separate sent-mail property code, so one field can hold,
+                ' e.g., the recipient for sent mail and the sender for received mail.
+                If _MailWasSent = True Then
+                    DoneXEvents = i._ValueMailPropSent
+                Else
+                    DoneXEvents = i._ValueMailProp
+                End If
+                ' A code above zero selects a mail property. Codes missing from the Select leave
+                ' the value as it stood, cleared or kept. Zero falls through to the fixed value.
+                If DoneXEvents > 0 Then
+                    cLogger.log(DoneXEvents)
+                    Select Case DoneXEvents
+                        Case 1
+                            i._FieldValue = _MailUser
+                        Case 2
+                            i._FieldValue = _MailUserAddress
+                        Case 3
+                            i._FieldValue = _MailSubject
+                        Case 4
+                            i._FieldValue = _MailSentOn
+                        Case 5
+                            i._FieldValue = _MailReceivedTime
+                        Case 6
+                            i._FieldValue = _MailSenderAddress
+                        Case 7
+                            i._FieldValue = _MailTo
+                        Case 8
+                            i._FieldValue = _MailCC
+                        Case 9
+                            i._FieldValue = _MailBody
+                        Case 10
+                            i._FieldValue = _MailCompany
+                        Case 11
+                            i._FieldValue = _MailName
+                        Case 12
+                            i._FieldValue = _MailSenderName
+                        Case 19 : i._FieldValue = _MailFolder
+                        Case 50 : i._FieldValue = _MailMD5
+                        Case 60 : i._FieldValue = myDocuWare.ShortUser
+                        Case 61 : i._FieldValue = myDocuWare.LongUser
+                        Case 70 : i._FieldValue = _UniqueID
+
+                        Case 91
+                            i._FieldValue = ""
+                        Case 92
+                            i._FieldValue = ""
+                        Case 93
+                            i._FieldValue = ""
+                    End Select
+
+                ElseIf i._ValueFixed <> "" Then
+
+                    Dim FixedValue As String = i._ValueFixed
+                    Dim FixedValueSent As String = i._ValueFixedSent
+
+                    ' "FOLDER#n" takes the n-th zero-based segment of _MailFullPath split on "\".
+                    ' For "A\B\C", "FOLDER#1" gives "B". A non-numeric or out-of-range n yields
+                    ' "".
+                    If Left(FixedValue, 7) = "FOLDER#" Then
+                        Try
+                            Dim FolderLayer As Integer = 0
+                            FolderLayer = CInt(Mid(FixedValue, 8))
+                            FixedValue = Split(_MailFullPath, "\")(FolderLayer)
+                        Catch ex As System.Exception
+                            FixedValue = ""
+                        End Try
+                    End If
+                    If Left(FixedValueSent, 7) = "FOLDER#" Then
+                        Try
+                            Dim FolderLayer As Integer = 0
+                            FolderLayer = CInt(Mid(FixedValueSent, 8))
+                            FixedValueSent = Split(_MailFullPath, "\")(FolderLayer)
+                        Catch ex As System.Exception
+                            FixedValueSent = ""
+                        End Try
+                    End If
+                    ' The sent variant applies only when it is non-empty and the mail was sent;
+                    ' otherwise the ordinary fixed value is used.
+                    If FixedValueSent = "" Then
+                        i._FieldValue = FixedValue
+                    ElseIf _MailWasSent = True Then
+                        i._FieldValue = FixedValueSent
+                    Else
+                        i._FieldValue = FixedValue
+                    End If
+                ElseIf _currentConfig._KeepValues = False Then
+                    i._FieldValue = ""
+                End If
+                cLogger.log(i._FieldValue)
+            Next
+            Dim ASF As Boolean = False
+            Try
+                ' All three subject settings must be set, or the subject is not searched.
+                If _currentConfig._SubjectKeyField <> "" And _currentConfig._SubjectKeyStart <> "" And _currentConfig._SubjectKeyEnd <> "" Then
+                    If _MailSubject.Contains(_currentConfig._SubjectKeyStart) And _MailSubject.Contains(_currentConfig._SubjectKeyEnd) Then
+                        ' InStr and Mid count from 1. For subject "Order [4711] done" with start
+                        ' "[" and end "]": start = 7 + 1 = 8, the end is found at 12, length = 4,
+                        ' content = "4711". Only the first start marker counts, and the end is
+                        ' searched after it.
+                        Dim intStart As Integer = InStr(_MailSubject, _currentConfig._SubjectKeyStart, CompareMethod.Text) + _currentConfig._SubjectKeyStart.Length
+                        ' If the end marker occurs only before the start marker, InStr returns 0,
+                        ' the length goes negative, Mid throws, and the empty Catch leaves the
+                        ' fields unchanged.
+                        Dim intLength As Integer = InStr(intStart, _MailSubject, _currentConfig._SubjectKeyEnd) - intStart
+                        Dim FieldContent As String = Mid(_MailSubject, intStart, intLength)
+
+                        For Each i As DocuWareField In _currentConfig.myFields
+                            If i._FieldName = _currentConfig._SubjectKeyField Then
+                                i._FieldValue = FieldContent
+                                ASF = True
+                                Exit For
+                            End If
+
+
+                        Next
+                        ' A key field not in the configuration is appended as a plain text field.
+                        ' Because it is added to the configuration's own list, later calls find it
+                        ' by name and overwrite it.
+                        If Not ASF = True Then
+                            Dim ADF As New DocuWareField
+                            ADF._FieldLabel = "SubjectKeyField"
+                            ADF._FieldName = _currentConfig._SubjectKeyField
+                            ADF._fieldType = DWFieldType.Text
+                            ADF._FieldValue = FieldContent
+                            ADF._IsDate = False
+                            ADF._IsKeyWord = False
+                            ADF._IsMustBeFilled = False
+                            ADF._IsNotSelektiv = True
+                            ADF._IsOnlySelectList = False
+                            ADF._IsReadOnly = False
+                            ADF._IsSelective = False
+                            ADF._IsStorageMask = False
+                            ADF._SQLConnection = ""
+                            _currentConfig.myFields.Add(ADF)
+                        End If
+                    End If
+                End If
+            Catch ex As System.Exception
+
+
+            End Try
+            Try
+                If _currentConfig._BodyKeyField <> "" And _currentConfig._BodyKeyStart <> "" And _currentConfig._BodyKeyEnd <> "" Then
+
+                    ' The body settings are semicolon lists matched by position. For example,
+                    ' fields "Order;Customer", starts "Ord:;Cust:" and ends "#;#" pair Order with
+                    ' "Ord:"/"#".
+                    Dim AllBodyKeyFields() As String = Split(_currentConfig._BodyKeyField, ";")
+                    Dim AllBodyKeyStarts() As String = Split(_currentConfig._BodyKeyStart, ";")
+                    Dim AllBodyKeyEnds() As String = Split(_currentConfig._BodyKeyEnd, ";")
+                    cLogger.log("Found " & AllBodyKeyFields.Length & " BodyKeyFields to search for")
+                    For i As Integer = 0 To AllBodyKeyFields.Length - 1
+                        Dim BodyASF As Boolean = False
+                        ' Each entry has its own Try. If a start or end list is shorter than the
+                        ' field list, only the entries without a partner fail and are skipped.
+                        Try
+                            If AllBodyKeyFields(i) <> "" And AllBodyKeyStarts(i) <> "" And AllBodyKeyEnds(i) <> "" Then
+                                cLogger.log("Reading " & AllBodyKeyFields(i))
+                                If _MailBody.Contains(AllBodyKeyStarts(i)) And _MailBody.Contains(AllBodyKeyEnds(i)) Then
+                                    ' Same extraction arithmetic as the subject key, applied to
+                                    ' the body.
+                                    Dim intStart As Integer = InStr(_MailBody, AllBodyKeyStarts(i), CompareMethod.Text) + AllBodyKeyStarts(i).Length
+                                    Dim intLength As Integer = InStr(intStart, _MailBody, AllBodyKeyEnds(i)) - intStart
+                                    Dim FieldContent As String = Mid(_MailBody, intStart, intLength)
+
+                                    For Each j As DocuWareField In _currentConfig.myFields
+                                        If j._FieldName = AllBodyKeyFields(i) Then
+                                            j._FieldValue = FieldContent
+                                            BodyASF = True
+                                            Exit For
+                                        End If
+                                    Next
+                                    If Not BodyASF = True Then
+                                        Dim ADF As New DocuWareField
+                                        ADF._FieldLabel = "BodyKeyField"
+                                        ADF._FieldName = AllBodyKeyFields(i)
+                                        ADF._fieldType = DWFieldType.Text
+                                        ADF._FieldValue = FieldContent
+                                        ADF._IsDate = False
+                                        ADF._IsKeyWord = False
+                                        ADF._IsMustBeFilled = False
+                                        ADF._IsNotSelektiv = True
+                                        ADF._IsOnlySelectList = False
+                                        ADF._IsReadOnly = False
+                                        ADF._IsSelective = False
+                                        ADF._IsStorageMask = False
+                                        ADF._SQLConnection = ""
+                                        _currentConfig.myFields.Add(ADF)
+                                    End If
+                                End If
+
+                            End If
+                        Catch ex As System.Exception
+
+
+                        End Try
+
+                    Next
+                End If
+            Catch ex As System.Exception
+                cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+            End Try
+            ' True is returned even when subject or body extraction failed.
+            Return True
+        Catch ex As System.Exception
+            If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+            ' SuperSilent suppresses the dialog; the failure is still reported through the False
+            ' result.
+            If SuperSilent = False Then TopMostMsgBox.Show("Build Index Error - " & ex.Message)
+            Return False
+        End Try
+    End Function
+
+#End Region
+#Region "Process Mail"
+
+    ''' <summary>
+    ''' Runs on send only when storeOnSend is set. Security is enabled here and always reset in
+    ''' Finally, including on every Exit Sub inside the Try.
+    ''' </summary>
+    Private Sub DoItemSend(ByVal sender As Object, ByVal item As Object)
+        cLogger.log("DoItemsSend - start")
+        If storeOnSend = True Then
+            cLogger.log("Send started")
+
+            Try
+                cLogger.log("Set security")
+                SetOutlookSecurity(True)
+
+                System.Windows.Forms.Application.EnableVisualStyles()
+                ' Versions 14 to 16 read the selected configuration from the ribbon drop-down;
+                ' older versions read the command bar list.
+                If OutlookApp.Version.StartsWith("14") Or OutlookApp.Version.StartsWith("15") Or OutlookApp.Version.StartsWith("16") Then
+                    ' The configuration must be set before the _SkipInternal check, which reads
+                    ' _currentConfig.
+                    SetCurrentConfig(AdxRibbonDropDown1.Items(AdxRibbonDropDown1.SelectedItemIndex).AsRibbonItem.Caption)
+                Else
+                    SetCurrentConfig(AdxCommandBarDropDownList1.Text)
+                End If
+
+                Dim aitem As Object = Nothing
+                cLogger.log("Set mail item")
+                aitem = item
+                cLogger.log("Check if internal")
+                If _currentConfig._SkipInternal = True Then
+
+                    Try
+                        ' Task requests are never archived when internal mail is skipped.
+                        If TypeOf item Is Outlook.TaskRequestItem Then Exit Sub
+                    Catch ex As System.Exception
+
+                    End Try
+
+                    Try
+
+                        GetMailValues(aitem)
+
+                        If _MailUserAddress.Contains("@") = False Then Exit Sub
+                        Dim SendDomain As String = "@" & Split(_MailUserAddress, "@")(1).ToUpper
+                        cLogger.log(SendDomain)
+                        If _MailDomain.Contains("@") = False Then Exit Sub
+                        Dim OwnDomain As String = _MailDomain.ToUpper
+                        cLogger.log(OwnDomain)
+                        If SendDomain = OwnDomain Then Exit Sub
+                    Catch ex As System.Exception
+                        If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+                    End Try
+
+                End If
+
+                Dim myCFG As New ArrayList
+                Dim SELCFG As String = ""
+
+                cLogger.log("Check if store on send")
+                ' Candidates are every configuration with _StoreOnSend, not just the selected one.
+                For Each it As aConfig In _myConfigs
+                    If it._StoreOnSend = True Then
+                        myCFG.Add(it._configName)
+                    End If
+
+                Next
+                Try
+
+
+                    ' With several candidates the user picks one. Cancel ends without archiving,
+                    ' and the selection is written back to the drop-down.
+                    If myCFG.Count > 1 Then
+                        'ask user
+                        cLogger.log(">1 configs")
+                        Dim configSelect As New fSelect(isoLang)
+                        Try
+                            configSelect.TopMost = True
+                        Catch ex As System.Exception
+
+                        End Try
+                        For Each it As String In myCFG
+                            configSelect.cbxConfig.Items.Add(it)
+                        Next
+
+                        configSelect.cbxConfig.SelectedIndex = 0
+                        If configSelect.ShowDialog() = DialogResult.Cancel Then Exit Sub
+                        If OutlookApp.Version.StartsWith("14") Or OutlookApp.Version.StartsWith("15") Or OutlookApp.Version.StartsWith("16") Then
+                            For i2 As Integer = 0 To AdxRibbonDropDown1.Items.Count - 1
+                                If AdxRibbonDropDown1.Items(i2).AsRibbonItem.Caption = configSelect.cbxConfig.Text Then
+                                    AdxRibbonDropDown1.SelectedItemIndex = i2
+                                    Exit For
+                                End If
+                            Next
+
+
+                        Else
+
+                            For i2 As Integer = 0 To AdxCommandBarDropDownList1.Items.Count - 1
+                                If AdxCommandBarDropDownList1.Items(i2) = configSelect.cbxConfig.Text Then
+                                    ' ListIndex is set to the Items position plus one. The same
+                                    ' offset is used at the single-candidate branch below.
+                                    AdxCommandBarDropDownList1.ListIndex = i2 + 1
+                                    Exit For
+                                End If
+                            Next
+
+
+                        End If
+                        configSelect.Dispose()
+                    ElseIf myCFG.Count = 1 Then
+                        ' With exactly one candidate the user only confirms. With none, nothing is
+                        ' archived.
+                        Dim texter As String = ""
+                        cLogger.log("Show message")
+                        If isoLang = 1 Then texter = "Store the sent Email?" Else texter = "Wollen Sie die gesendete Email archivieren?"
+                        cLogger.log("Create form")
+                        ' The form is only a topmost owner for the MessageBox.
+                        Dim fakeform As New Form
+
+                        fakeform.BringToFront()
+                        fakeform.TopMost = True
+                        cLogger.log("Ask user")
+                        If MessageBox.Show(fakeform, texter, "MailConnect", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+                            cLogger.log("Select config")
+                            If OutlookApp.Version.StartsWith("14") Or OutlookApp.Version.StartsWith("15") Or OutlookApp.Version.StartsWith("16") Then
+                                For i2 As Integer = 0 To AdxRibbonDropDown1.Items.Count - 1
+                                    If AdxRibbonDropDown1.Items(i2).AsRibbonItem.Caption = myCFG(0) Then
+                                        AdxRibbonDropDown1.SelectedItemIndex = i2
+
+                                        Exit For
+                                    End If
+                                Next
+
+
+                            Else
+                                For i2 As Integer = 0 To AdxCommandBarDropDownList1.Items.Count - 1
+                                    If AdxCommandBarDropDownList1.Items(i2) = myCFG(0) Then
+                                        AdxCommandBarDropDownList1.ListIndex = i2 + 1
+                                        Exit For
+                                    End If
+                                Next
+                            End If
+                        Else
+                            Exit Sub
+                        End If
+                        fakeform.Dispose()
+
+                    Else
+                        Exit Sub
+
+                    End If
+
+                Catch ex As System.Exception
+                    If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+                End Try
+                ' The configuration is read again because the selection above may have changed the
+                ' drop-down. This must stay after the selection step.
+                Try
+                    If OutlookApp.Version.StartsWith("14") Or OutlookApp.Version.StartsWith("15") Or OutlookApp.Version.StartsWith("16") Then
+                        SetCurrentConfig(AdxRibbonDropDown1.Items(AdxRibbonDropDown1.SelectedItemIndex).AsRibbonItem.Caption)
+                    Else
+                        SetCurrentConfig(AdxCommandBarDropDownList1.Text)
+                    End If
+                Catch ex As System.Exception
+
+                End Try
+                cLogger.log("Process mail")
+                ProcessMail(aitem, 1, 1, False)
+
+            Catch ex As System.Exception
+                If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+            Finally
+                ' Resets security on every path out of the Try.
+                SetOutlookSecurity(False)
+            End Try
+        End If
+    End Sub
+
+
+#End Region
+#Region "Addin Events"
+    Private Sub AddinModule_AddinBeginShutdown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AddinBeginShutdown
+
+    End Sub
+
+    Private Sub AddinModule_AddinInitialize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.AddinInitialize
+        mySecurityManager = New AddinExpress.Outlook.SecurityManager()
+
+        MailConnectCommandBar.UseForRibbon = bNot2010
+
+        System.Windows.Forms.Application.EnableVisualStyles()
+    End Sub
+
+    Private Sub AddinModule_AddinStartupComplete(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.AddinStartupComplete
+        Try
+            ' The Outlook version is stored under the current user's key. A failure is ignored.
+            My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("OutlookVersion", OutlookApp.Version, RegistryValueKind.String)
+        Catch ex As System.Exception
+
+        End Try
+
+        Try
+            ' Version 11 has no Categories collection, so only the _office2003 flag is set.
+            If OutlookApp.Version.StartsWith("11") = False Then
+                Dim categories As Microsoft.Office.Interop.Outlook.Categories = OutlookApp.GetNamespace("MAPI").Categories
+                Dim newCategoryName As String = ""
+                If isoLang = 1 Then
+                    newCategoryName = "Stored with MailConnect"
+                Else
+                    newCategoryName = "Archiviert mit MailConnect"
+                End If
+                Dim categoryExist As Boolean = False
+                ' The name is compared before adding to avoid duplicate categories. The name
+                ' depends on isoLang, so changing the language adds a second category.
+                For Each category As Microsoft.Office.Interop.Outlook.Category In categories
+                    If category.Name = newCategoryName Then
+                        ' Category already exist
+                        categoryExist = True
+                        Exit For
+                    End If
+                Next
+
+                If categoryExist = False Then categories.Add(newCategoryName, Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorGreen)
+            Else
+                _office2003 = True
+            End If
+        Catch ex As System.Exception
+            If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+        End Try
+
+
+        Dim bCheckFolders As Boolean = False
+        Dim bHasFoldersToMonitor As Boolean = False
+        Dim bHasFolderToStoreSent As Boolean = False
+        For Each co As aConfig In _myConfigs
+            If co._FoldersToMonitor.Count > 0 Then
+
+                For Each fld As String In co._FoldersToMonitor
+                    ' Placeholders in the configured path are resolved before the folder is looked
+                    ' up.
+                    Dim folderpath As String = resolvePlacholderInFolder(fld)
+                    Try
+
+                        Dim myFld As Outlook.MAPIFolder = GetFolder(folderpath)
+
+                        If myFld IsNot Nothing Then
+                            cLogger.log("### Füge Überwachung hinzu für Ordner: " & myFld.Name.ToString)
+                            Dim rsh As FolderAction = New FolderAction(Me)
+                            ' The third argument extends monitoring to subfolders when the
+                            ' configuration asks for it.
+                            rsh.ConnectTo(myFld, True, co._monitorSubFolders)
+                            AddHandler rsh.NewItemAdded2, AddressOf NewItemInFolder
+                            bHasFoldersToMonitor = True
+                            If co._CheckFoldersOnStartup = True Then
+                                ' Once the user chooses to cancel, startup processing is skipped
+                                ' for all remaining folders, but their monitoring is still
+                                ' attached.
+                                If bCheckFolders = False Then
+                                    ' Processing runs only when the configuration asks for a
+                                    ' startup check. A False result offers the user the choice to
+                                    ' cancel.
+                                    If WorkFolder(myFld, co._configGUID) = False Then
+                                        'Auto Processing failed
+                                        Dim satxt As String = ""
+                                        If isoLang = 1 Then
+                                            satxt = "Do you want to cancel the processing of monitored folders?"
+                                        Else
+                                            satxt = "Wollen Sie die Verarbeitung der Überwachten Ordner abbrechen?"
+                                        End If
+                                        If TopMostMsgBox.Show(satxt, "MailConnect", MessageBoxButtons.YesNo) = DialogResult.Yes Then
+                                            bCheckFolders = True
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        ElseIf isoLang = 1 Then
+                            If SuperSilent = False Then
+                                TopMostMsgBox.Show("The following folder is set to be monitored but does not exist in your Outlook profile:" & vbNewLine & Chr(34) & folderpath & Chr(34) & vbNewLine & "Please check your settings")
+                            End If
+                        Else
+                            If SuperSilent = False Then
+                                TopMostMsgBox.Show("Der folgende Ordner soll überwacht werden, wurde aber in Ihrem Outlook Profil nicht gefunden:" & vbNewLine & Chr(34) & folderpath & Chr(34) & vbNewLine & "Bitte überprüfen Sie Ihre Einstellungen")
+                            End If
+                        End If
+                    Catch ex As System.Exception
+                        If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+                    End Try
+                Next
+
+            End If
+
+            ' Only one watcher is attached to Sent Items, however many configurations have
+            ' _StoreOnSend.
+            If co._StoreOnSend = True And bHasFolderToStoreSent = False Then
+                Dim F As Microsoft.Office.Interop.Outlook.MAPIFolder = Nothing
+                F = OutlookApp.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail)
+                If Not F Is Nothing Then
+                    Dim rsh As FolderAction = New FolderAction(Me)
+                    rsh.ConnectTo(F, True)
+                    AddHandler rsh.NewItemAdded2, AddressOf NewItemInFolder
+                    bHasFolderToStoreSent = True
+                End If
+            End If
+
+        Next
+
+
+        ' The button is created only when at least one monitored folder was found.
+        If bHasFoldersToMonitor = True Then
+            cLogger.log("Has Folders to Monitor")
+            Try
+                Dim ctl As AddinExpress.MSO.ADXCommandBarButton = New AddinExpress.MSO.ADXCommandBarButton
+
+                AddHandler ctl.Click, AddressOf ContextClickAction
+
+                ctl.ControlTag = Guid.NewGuid.ToString
+                ctl.ImageTransparentColor = System.Drawing.Color.Transparent
+                ctl.Temporary = True
+
+                ctl.FaceID = 2116
+                ctl.Style = AddinExpress.MSO.ADXMsoButtonStyle.adxMsoButtonIconAndCaption
+                ctl.Temporary = True
+                ctl.UpdateCounter = 5
+
+                If isoLang = 1 Then
+                    ctl.Caption = "Monitored folders"
+                Else
+                    ctl.Caption = "Überwachte Ordner"
+                End If
+                ctl.Tag = 9999
+            Catch ex As System.Exception
+                If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+            End Try
+
+        End If
+
+
+        ' The configuration mail search and update controller are skipped when
+        ' _DontSearchConfigMail is set.
+        If _DontSearchConfigMail = False Then
+            cLogger.log("Search config mail - start")
+            SearchConfigMail()
+            cLogger.log("Search config mail - done")
+
+            SetUpdateController()
+        End If
+    End Sub
+#End Region
+
+End Class

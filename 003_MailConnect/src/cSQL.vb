@@ -1,0 +1,193 @@
+Imports MySql.Data
+Imports MySql.Data.MySqlClient
+Imports System.Data.OleDb
+Imports System.Data.Odbc
+
+''' <summary>
+''' Four variants of one routine, for OLE DB, ODBC, SQL Server and MySQL. Each returns the first
+''' column of every row as a string, capped at limitSQL rows. On failure it shows a message and
+''' returns the rows read so far, which may be none.
+''' </summary>
+Public Class cSQL
+
+   Friend Shared Function executeSQLOleDb(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+
+      Dim count As Integer
+      Dim strings As New ArrayList
+      Dim olecon As System.Data.OleDb.OleDbConnection = Nothing
+      Dim olecmd As System.Data.OleDb.OleDbCommand = Nothing
+      Dim oleReader As System.Data.OleDb.OleDbDataReader = Nothing
+
+
+      Try
+         olecon = New System.Data.OleDb.OleDbConnection(sConn)
+         olecon.Open()
+
+         Dim sSQL As String
+         sSQL = sQuery
+         olecmd = New System.Data.OleDb.OleDbCommand(sSQL, olecon)
+         oleReader = olecmd.ExecuteReader()
+         count = 0
+         ' count is raised before the check, so at most limitSQL rows are kept. With limitSQL 100,
+         ' reading stops at row 101. A limit of zero or less returns an empty list.
+         Do While oleReader.Read()
+            count = count + 1
+            If count > limitSQL Then Exit Do
+            ' A DBNull value becomes "".
+            strings.Add(oleReader(0).ToString)
+         Loop
+      Catch ex As Exception
+         TopMostMsgBox.Show(ex.Message)
+      Finally
+         ' The reader is closed before the command and the connection, in reverse order of
+         ' creation.
+         If Not oleReader Is Nothing Then
+            oleReader.Close()
+            oleReader = Nothing
+         End If
+         If Not olecmd Is Nothing Then
+            olecmd.Dispose()
+            olecmd = Nothing
+         End If
+         If Not olecon Is Nothing Then
+            olecon.Close()
+            olecon = Nothing
+         End If
+      End Try
+
+      Return strings
+
+   End Function
+
+   Friend Shared Function executeSQLODbc(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+
+      Dim count As Integer
+      Dim strings As New ArrayList
+      Dim olecon As System.Data.Odbc.OdbcConnection = Nothing
+      Dim olecmd As System.Data.Odbc.OdbcCommand = Nothing
+      Dim oleReader As System.Data.Odbc.OdbcDataReader = Nothing
+
+
+      Try
+         olecon = New System.Data.Odbc.OdbcConnection(sConn)
+         olecon.Open()
+
+         Dim sSQL As String
+         sSQL = sQuery
+         olecmd = New System.Data.Odbc.OdbcCommand(sSQL, olecon)
+         oleReader = olecmd.ExecuteReader()
+         count = 0
+         ' Same row limit as executeSQLOleDb.
+         Do While oleReader.Read()
+            count = count + 1
+            If count > limitSQL Then Exit Do
+            strings.Add(oleReader(0).ToString)
+         Loop
+      Catch ex As Exception
+         TopMostMsgBox.Show(ex.Message)
+      Finally
+         ' Same cleanup order as executeSQLOleDb: reader, then command, then connection.
+         If Not oleReader Is Nothing Then
+            oleReader.Close()
+            oleReader = Nothing
+         End If
+         If Not olecmd Is Nothing Then
+            olecmd.Dispose()
+            olecmd = Nothing
+         End If
+         If Not olecon Is Nothing Then
+            olecon.Close()
+            olecon = Nothing
+         End If
+      End Try
+
+      Return strings
+
+   End Function
+
+   Friend Shared Function executeSQLsql(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+
+      Dim count As Integer
+      Dim strings As New ArrayList
+      Dim oleCon As SqlClient.SqlConnection = Nothing
+      Dim oleCmd As SqlClient.SqlCommand = Nothing
+      Dim oleReader As SqlClient.SqlDataReader = Nothing
+
+      Try
+
+         oleCon = New SqlClient.SqlConnection(sConn)
+         oleCon.Open()
+         Dim sSQL As String
+         sSQL = sQuery
+         oleCmd = New SqlClient.SqlCommand(sSQL, oleCon)
+         oleReader = oleCmd.ExecuteReader()
+         count = 0
+         ' Same row limit as executeSQLOleDb.
+         Do While oleReader.Read()
+            count = count + 1
+            If count > limitSQL Then Exit Do
+            strings.Add(oleReader(0).ToString)
+         Loop
+      Catch ex As Exception
+         TopMostMsgBox.Show(ex.Message)
+      Finally
+         If Not oleReader Is Nothing Then
+            oleReader.Close()
+            oleReader = Nothing
+         End If
+         If Not oleCmd Is Nothing Then
+            oleCmd.Dispose()
+            oleCmd = Nothing
+         End If
+         If Not oleCon Is Nothing Then
+            oleCon.Close()
+            oleCon = Nothing
+         End If
+      End Try
+      Return strings
+
+   End Function
+
+   Friend Shared Function executeSQLmysql(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+
+      Dim count As Integer
+      Dim strings As New ArrayList
+      Dim oleCon As MySqlClient.MySqlConnection = Nothing
+      Dim oleCmd As MySqlClient.MySqlCommand = Nothing
+      Dim oleReader As MySqlClient.MySqlDataReader = Nothing
+
+      Try
+         oleCon = New MySqlClient.MySqlConnection(sConn)
+         oleCon.Open()
+         Dim sSQL As String
+         sSQL = sQuery
+         oleCmd = New MySqlClient.MySqlCommand(sSQL, oleCon)
+         oleReader = oleCmd.ExecuteReader()
+         count = 0
+         ' Same row limit as executeSQLOleDb.
+         Do While oleReader.Read()
+            count = count + 1
+            If count > limitSQL Then Exit Do
+            strings.Add(oleReader(0).ToString)
+         Loop
+      Catch ex As Exception
+         TopMostMsgBox.Show(ex.Message)
+      Finally
+         If Not oleReader Is Nothing Then
+            oleReader.Close()
+            oleReader = Nothing
+         End If
+         If Not oleCmd Is Nothing Then
+            oleCmd.Dispose()
+            oleCmd = Nothing
+         End If
+         If Not oleCon Is Nothing Then
+            oleCon.Close()
+            oleCon = Nothing
+         End If
+      End Try
+      Return strings
+
+   End Function
+
+End Class
