@@ -90,6 +90,18 @@ Partial Public Class AddinModule
         Me.DoInit(False)
     End Sub
 
+    Private Sub RibbonReload(ByVal sender As Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As Boolean) Handles AdxRibbonButton3.OnClick
+        Me.DoInit(False)
+    End Sub
+
+    Private Sub RibbonStore(ByVal sender As Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As Boolean) Handles AdxRibbonButton1.OnClick
+        ClickAction(sender)
+    End Sub
+
+    Private Sub ConfigChange(ByVal sender As Object) Handles AdxCommandBarDropDownList1.Change
+        mMail.SetCurrentConfig(Me.AdxCommandBarDropDownList1.Text)
+    End Sub
+
 
     Private Sub ClickAction(ByVal sender As Object) Handles AdxCommandBarButton1.Click
 

@@ -60,7 +60,7 @@ Partial Public Class AddinModule
                                         End If
 
                                         Dim sMSG As String
-                                        If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                        If mMail.isoLang = MailConnect.mMail.Language.English Then
                                             sMSG = "The Email was already stored by " & sStoredBy & vbNewLine & "Store again?"
                                         Else
                                             sMSG = "Die Email wurde bereits archiviert von " & sStoredBy & vbNewLine & "Erneut archivieren?"
@@ -81,7 +81,7 @@ Partial Public Class AddinModule
                                                 xMail.Close(Outlook.OlInspectorClose.olSave)
 
                                             End If
-                                            If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                            If mMail.isoLang = MailConnect.mMail.Language.English Then
                                                 If mMail._currentConfig._DeleteMail Then
                                                     sMSG = sMSG & " delete the email"
 
@@ -218,7 +218,7 @@ Partial Public Class AddinModule
 
                         Else
                             Dim sMSGx As String = ""
-                            If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                            If mMail.isoLang = MailConnect.mMail.Language.English Then
                                 sMSGx = "The Email has already been stored. Store again?"
 
                             Else
@@ -307,7 +307,7 @@ Partial Public Class AddinModule
                         ' this form session before it was cancelled.
                         If mMail.wasStored Then
                             Dim sMSG As String = ""
-                            If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                            If mMail.isoLang = MailConnect.mMail.Language.English Then
 
                                 If mMail._currentConfig._DeleteMail Then
                                     sMSG = sMSG & " delete the email"
@@ -364,7 +364,7 @@ Partial Public Class AddinModule
                         ' the next mail and returns True.
                         If iCount < iCounter Then
                             Dim sMSG As String = ""
-                            If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                            If mMail.isoLang = MailConnect.mMail.Language.English Then
                                 sMSG = "Do you want to cancel storing the selected emails?"
 
                             Else
@@ -466,7 +466,7 @@ FinishMail:
                                 Dim smm As String = ""
                                 Dim smmH As String = ""
                                 Dim smmurl As String = ""
-                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                If mMail.isoLang = MailConnect.mMail.Language.English Then
 
                                     ' The footer carries the configuration name, storedDocIDMSG
                                     ' and the current time in the local format.
@@ -504,7 +504,7 @@ FinishMail:
                                             If Not mMail.wasAttachment.Contains(xMail.Attachments(i).FileName) And Not (mMail.wasEmailStored And mMail._currentConfig._MailFormat = 0) Then
 
                                                 Dim sMSGDELx As String = ""
-                                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                                If mMail.isoLang = MailConnect.mMail.Language.English Then
                                                     sMSGDELx = "The Attachment " & """" & xMail.Attachments(i).FileName & """" & " was not stored." & vbNewLine & _
                                                         "Do you want to delete the Attachment anyway?"
                                                 Else
@@ -514,7 +514,7 @@ FinishMail:
                                                 End If
                                                 If Not mMail._currentConfig._keepUnstoredAttachments Then
                                                     If TopMostMsgBox.Show(sMSGDELx, "MailConnect", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
-                                                        If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                                        If mMail.isoLang = MailConnect.mMail.Language.English Then
                                                             stextAdd.AppendLine("Removed Attachment: " & xMail.Attachments(i).FileName)
                                                         Else
 
@@ -527,7 +527,7 @@ FinishMail:
 
                                                 End If
                                             Else
-                                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                                If mMail.isoLang = MailConnect.mMail.Language.English Then
                                                     stextAdd.AppendLine("Removed Attachment: " & xMail.Attachments(i).FileName)
                                                 Else
 
@@ -597,7 +597,7 @@ FinishMail:
                                         End If
                                     Next
                                     If mMail.storedDocIDMSG <> "" Then
-                                        sSubjectPrefix = Replace(sSubjectPrefix, "{DWDOCID}", mMail.storedDocID)
+                                        sSubjectPrefix = Replace(sSubjectPrefix, "{DWDOCID}", mMail.storedDocIDMSG)
 
                                     End If
 
@@ -646,7 +646,7 @@ FinishMail:
                             Try
                                 'Category setzen
                                 Dim sStoredwith As String = ""
-                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                If mMail.isoLang = MailConnect.mMail.Language.English Then
                                     sStoredwith = "Stored with MailConnect"
                                 Else
                                     sStoredwith = "Archiviert mit MailConnect"
@@ -710,7 +710,7 @@ FinishMail:
                                 ' decides by the _SaveMail setting instead.
                                 If mMail.wasEmailStored = False Then
                                     Dim sMSG As String = ""
-                                    If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                    If mMail.isoLang = MailConnect.mMail.Language.English Then
                                         sMSG = "Only Attachments were stored. Do you want to delete the Email anyway?"
                                     Else
                                         sMSG = "Es wurden nur Attachments archiviert. Wollen Síe die Email trotzdem löschen?"
@@ -830,7 +830,7 @@ FinishMail:
                                 Dim smm As String = ""
                                 Dim smmH As String = ""
                                 Dim smmurl As String = ""
-                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                If mMail.isoLang = MailConnect.mMail.Language.English Then
 
                                     smm = "Stored with MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
                                     If sWebClientURL <> "" Then
@@ -858,7 +858,7 @@ FinishMail:
                                             If Not mMail.wasAttachment.Contains(xMail.Attachments(i).FileName) And Not (mMail.wasEmailStored And mMail._currentConfig._MailFormat = 0) Then
 
                                                 Dim sMSGDELx As String = ""
-                                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                                If mMail.isoLang = MailConnect.mMail.Language.English Then
                                                     sMSGDELx = "The Attachment " & """" & xMail.Attachments(i).FileName & """" & " was not stored." & vbNewLine & _
                                                         "Do you want to delete the Attachment anyway?"
                                                 Else
@@ -868,7 +868,7 @@ FinishMail:
                                                 End If
                                                 If Not mMail._currentConfig._keepUnstoredAttachments Then
                                                     If TopMostMsgBox.Show(sMSGDELx, "MailConnect", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
-                                                        If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                                        If mMail.isoLang = MailConnect.mMail.Language.English Then
                                                             stextAdd.AppendLine("Removed Attachment: " & xMail.Attachments(i).FileName)
                                                         Else
 
@@ -881,7 +881,7 @@ FinishMail:
 
                                                 End If
                                             Else
-                                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                                If mMail.isoLang = MailConnect.mMail.Language.English Then
                                                     stextAdd.AppendLine("Removed Attachment: " & xMail.Attachments(i).FileName)
                                                 Else
 
@@ -999,7 +999,7 @@ FinishMail:
                             Try
                                 'Category setzen
                                 Dim sStoredwith As String = ""
-                                If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                If mMail.isoLang = MailConnect.mMail.Language.English Then
                                     sStoredwith = "Stored with MailConnect"
                                 Else
                                     sStoredwith = "Archiviert mit MailConnect"
@@ -1053,7 +1053,7 @@ FinishMail:
                                 ' rather than what was actually stored.
                                 If mMail._currentConfig._SaveMail = False Then
                                     Dim sMSG As String = ""
-                                    If mMail.isoLang = MailConnect.mMail.Language.Deutsch Then
+                                    If mMail.isoLang = MailConnect.mMail.Language.English Then
                                         sMSG = "Only Attachments were stored. Do you want to delete the Email anyway?"
                                     Else
                                         sMSG = "Es wurden nur Attachments archiviert. Wollen Síe die Email trotzdem löschen?"

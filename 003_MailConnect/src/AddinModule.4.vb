@@ -206,4 +206,56 @@ Partial Public Class AddinModule
 
         End If
     End Function
+
+    ''' <summary>
+    ''' Reads the mail values that BuildIndex maps to the index fields. A mail whose sender is the
+    ''' current user counts as sent, and its first recipient is then the user it is filed under.
+    ''' Dates follow myCult, with the time only when TIMEINDATE is set. False when the item cannot be
+    ''' read as a mail.
+    ''' </summary>
+    Friend Function GetMailValues(ByVal xMail As Object) As Boolean
+        Try
+            _MailSubject = xMail.Subject & ""
+            _MailBody = xMail.Body & ""
+            _MailTo = xMail.To & ""
+            _MailCC = xMail.CC & ""
+            _MailBilling = xMail.BillingInformation & ""
+            _MailMileage = xMail.Mileage & ""
+            _MailSenderName = xMail.SenderName & ""
+            _MailSenderAddress = mMAPI.GetSMTPSenderfromMail(xMail) & ""
+            If _MailSenderAddress = "" Then _MailSenderAddress = getSender(xMail)
+
+            Dim sMySMTP As String = getMySMTPAddress()
+            _MailDomain = If(sMySMTP.Contains("@"), Mid(sMySMTP, InStr(sMySMTP, "@")), "")
+            _MailWasSent = sMySMTP <> "" AndAlso String.Equals(_MailSenderAddress, sMySMTP, StringComparison.OrdinalIgnoreCase)
+            If _MailWasSent Then
+                _MailUser = xMail.Recipients(1).Name & ""
+                _MailUserAddress = xMail.Recipients(1).Address & ""
+            Else
+                _MailUser = _MailSenderName
+                _MailUserAddress = _MailSenderAddress
+            End If
+
+            Dim sFormat As String = If(_currentConfig._UseTimeInDate, "G", "d")
+            _MailSentOn = CDate(xMail.SentOn).ToString(sFormat, myCult)
+            _MailReceivedTime = CDate(xMail.ReceivedTime).ToString(sFormat, myCult)
+            _MailFolder = xMail.Parent.Name & ""
+            _MailFullPath = xMail.Parent.FolderPath & ""
+
+            _MailCompany = ""
+            _MailName = ""
+            If _currentConfig._GetAddressBookEntries Then GetAddressbookValue(_MailUserAddress, _currentConfig._AddressBookPath)
+
+            ' The hash of the exported mail is the key the duplicate check searches for.
+            Dim sTemp As String = IO.Path.GetTempFileName()
+            xMail.SaveAs(sTemp, Outlook.OlSaveAsType.olMSG)
+            _MailMD5 = getMD5(sTemp)
+            IO.File.Delete(sTemp)
+            _UniqueID = _GetUniqueID()
+            Return True
+        Catch ex As Exception
+            If mMail._dL Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+            Return False
+        End Try
+    End Function
 End Class

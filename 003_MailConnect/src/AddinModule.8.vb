@@ -568,6 +568,7 @@ Partial Public Class AddinModule
                     ctl.Caption = "Überwachte Ordner"
                 End If
                 ctl.Tag = 9999
+                MailConnectCommandBar.Controls.Add(ctl)
             Catch ex As System.Exception
                 If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
             End Try

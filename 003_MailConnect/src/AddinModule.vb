@@ -516,11 +516,6 @@ Partial Public Class AddinModule
             rItem.Id = "adxRibbonItem_c2189763eea946b78904f904e5a1119a"
             rItem.ImageTransparentColor = System.Drawing.Color.Transparent
             AdxRibbonDropDown1.Items.Add(rItem)
-            If isoLang = 1 Then
-                AdxCommandBarDropDownList1.Items.Add("Your trial license has expired")
-            Else
-                AdxCommandBarDropDownList1.Items.Add("Ihre Testlizenz ist abgelaufen")
-            End If
         End If
         Try
             ' Office command-bar lists count from 1, so this selects the first entry. The ribbon

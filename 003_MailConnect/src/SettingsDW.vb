@@ -3,11 +3,12 @@ Imports System.Text
 Imports System.Xml
 
 ''' <summary>
-''' Reads and rewrites the settings file next to the application.
+''' Reads the given settings file (by default the one next to the application) and rewrites the
+''' one next to the application.
 ''' </summary>
 Public Class SettingsDW
 
-    Public Shared Function GetSetting(key As String) As String
+    Public Shared Function GetSetting(key As String, Optional configPath As String = "") As String
 
         Try
 
@@ -15,7 +16,7 @@ Public Class SettingsDW
             sFile.Append(My.Application.Info.DirectoryPath)
             sFile.Append("\")
             sFile.Append("DocuWare.Gapi.dll.settings")
-            Dim configPath As String = sFile.ToString
+            If configPath = "" Then configPath = sFile.ToString
             Dim oDoc As New XmlDocument
             oDoc.Load(configPath)
             ' Absolute path; only the first ConnectionSettings entry is read.

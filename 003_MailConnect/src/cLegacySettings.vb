@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Reads program settings from MailConnect.config, in the common or the per-user application data
-''' folder. Stored values are passed through mLegacyCrypt.LegacyQuickDecrypt before they are
+''' folder. Stored values are passed through mCrypt.QuickDecrypt before they are
 ''' returned.
 ''' </summary>
 Public Class cLegacySettings
@@ -73,7 +73,7 @@ Public Class cLegacySettings
          Dim v As String = setting.Attributes.GetNamedItem("value").Value
          ' An empty value is returned as "" without decryption.
          If v <> "" Then
-            returnValue = mLegacyCrypt.LegacyQuickDecrypt(v)
+            returnValue = mCrypt.QuickDecrypt(v)
          Else
             returnValue = ""
          End If

@@ -5,12 +5,12 @@ Imports System.Data.Odbc
 
 ''' <summary>
 ''' Four variants of one routine, for OLE DB, ODBC, SQL Server and MySQL. Each returns the first
-''' column of every row as a string, capped at limitSQL rows. On failure it shows a message and
-''' returns the rows read so far, which may be none.
+''' column of every row as a string, "col0 (col1)" with bWithType, capped at limitSQL rows; an
+''' empty query only opens the connection. On failure it shows a message and returns Nothing.
 ''' </summary>
 Public Class cSQL
 
-   Friend Shared Function executeSQLOleDb(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+   Friend Shared Function executeSQLOleDb(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -22,6 +22,7 @@ Public Class cSQL
       Try
          olecon = New System.Data.OleDb.OleDbConnection(sConn)
          olecon.Open()
+         If sQuery = "" Then Return strings
 
          Dim sSQL As String
          sSQL = sQuery
@@ -34,10 +35,11 @@ Public Class cSQL
             count = count + 1
             If count > limitSQL Then Exit Do
             ' A DBNull value becomes "".
-            strings.Add(oleReader(0).ToString)
+            strings.Add(oleReader(0).ToString & If(bWithType, " (" & oleReader(1).ToString & ")", ""))
          Loop
       Catch ex As Exception
          TopMostMsgBox.Show(ex.Message)
+         Return Nothing
       Finally
          ' The reader is closed before the command and the connection, in reverse order of
          ' creation.
@@ -59,7 +61,7 @@ Public Class cSQL
 
    End Function
 
-   Friend Shared Function executeSQLODbc(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+   Friend Shared Function executeSQLODbc(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -71,6 +73,7 @@ Public Class cSQL
       Try
          olecon = New System.Data.Odbc.OdbcConnection(sConn)
          olecon.Open()
+         If sQuery = "" Then Return strings
 
          Dim sSQL As String
          sSQL = sQuery
@@ -81,10 +84,11 @@ Public Class cSQL
          Do While oleReader.Read()
             count = count + 1
             If count > limitSQL Then Exit Do
-            strings.Add(oleReader(0).ToString)
+            strings.Add(oleReader(0).ToString & If(bWithType, " (" & oleReader(1).ToString & ")", ""))
          Loop
       Catch ex As Exception
          TopMostMsgBox.Show(ex.Message)
+         Return Nothing
       Finally
          ' Same cleanup order as executeSQLOleDb: reader, then command, then connection.
          If Not oleReader Is Nothing Then
@@ -105,7 +109,7 @@ Public Class cSQL
 
    End Function
 
-   Friend Shared Function executeSQLsql(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+   Friend Shared Function executeSQLsql(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -117,6 +121,7 @@ Public Class cSQL
 
          oleCon = New SqlClient.SqlConnection(sConn)
          oleCon.Open()
+         If sQuery = "" Then Return strings
          Dim sSQL As String
          sSQL = sQuery
          oleCmd = New SqlClient.SqlCommand(sSQL, oleCon)
@@ -126,10 +131,11 @@ Public Class cSQL
          Do While oleReader.Read()
             count = count + 1
             If count > limitSQL Then Exit Do
-            strings.Add(oleReader(0).ToString)
+            strings.Add(oleReader(0).ToString & If(bWithType, " (" & oleReader(1).ToString & ")", ""))
          Loop
       Catch ex As Exception
          TopMostMsgBox.Show(ex.Message)
+         Return Nothing
       Finally
          If Not oleReader Is Nothing Then
             oleReader.Close()
@@ -148,7 +154,7 @@ Public Class cSQL
 
    End Function
 
-   Friend Shared Function executeSQLmysql(ByVal sConn As String, ByVal sQuery As String) As ArrayList
+   Friend Shared Function executeSQLmysql(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -159,6 +165,7 @@ Public Class cSQL
       Try
          oleCon = New MySqlClient.MySqlConnection(sConn)
          oleCon.Open()
+         If sQuery = "" Then Return strings
          Dim sSQL As String
          sSQL = sQuery
          oleCmd = New MySqlClient.MySqlCommand(sSQL, oleCon)
@@ -168,10 +175,11 @@ Public Class cSQL
          Do While oleReader.Read()
             count = count + 1
             If count > limitSQL Then Exit Do
-            strings.Add(oleReader(0).ToString)
+            strings.Add(oleReader(0).ToString & If(bWithType, " (" & oleReader(1).ToString & ")", ""))
          Loop
       Catch ex As Exception
          TopMostMsgBox.Show(ex.Message)
+         Return Nothing
       Finally
          If Not oleReader Is Nothing Then
             oleReader.Close()

@@ -7,6 +7,21 @@ Imports System.Windows.Forms.VisualStyles
 Module mMail
     Public isoLang As Byte = 1
 
+    ''' <summary>
+    ''' The value of isoLang that selects English texts; any other value selects German.
+    ''' </summary>
+    Friend Enum Language
+        English = 1
+    End Enum
+
+    ''' <summary>
+    ''' Codes of MAILPROPREC and MAILPROPSENT. Code 50 fills a field with the mail's MD5, the key
+    ''' the duplicate check searches the archive for.
+    ''' </summary>
+    Friend Enum GetMailPropertyValue
+        DocuWare_Idx = 50
+    End Enum
+
 #Region "Config Properties"
 
     Friend _myConfigs As New theConfigs

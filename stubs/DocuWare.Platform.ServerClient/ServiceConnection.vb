@@ -3,7 +3,7 @@
 ' it and no such server can be had, so it holds only the members those files call and does their
 ' work on this machine:
 ' - DW_ARCHIVES names the folder of archive definitions: one XML file per server (see
-'   sample/localhost.xml). Unset, it is the "archives" folder beside this assembly, a copy of
+'   sample/localhost.xml). Unset, it is the "archives" folder beside the program, a copy of
 '   sample/. A connection opens the archive whose Server Name equals the host of its URL.
 ' - DW_ARCHIVE_DATA names the folder where the stored documents stay across runs:
 '   <server>/<file cabinet id>/index.xml (index values, sections, stamps) and a folder of files
@@ -131,7 +131,7 @@ End Class
 Friend Module Archive
     Friend Function FindServer(host As String) As XElement
         Dim folder = Environment.GetEnvironmentVariable("DW_ARCHIVES")
-        If folder = "" Then folder = Path.Combine(Path.GetDirectoryName(GetType(ServiceConnection).Assembly.Location), "archives")
+        If folder = "" Then folder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "archives")
         If Directory.Exists(folder) Then
             For Each file In Directory.GetFiles(folder, "*.xml")
                 Dim root = XDocument.Load(file).Root

@@ -1,0 +1,383 @@
+''' <summary>
+''' The storage mask. It shows one labelled entry per storage-mask field of the current
+''' configuration, filled with the values BuildIndex computed, and stores the mail and/or its
+''' attachments with the values the user checked and completed. The constructor runs the whole
+''' mask: modally, or with robotStore storing at once without waiting for the user. DialogResult
+''' is OK when a store closed the mask, otherwise Cancel.
+''' </summary>
+Public Class fMail
+
+   Private myMail As Object
+   Private bLang As Byte
+   Private myBoxes As New List(Of ComboBox)
+   Private sEnterText As String = ""
+
+   Public Sub New(ByVal xMail As Object, ByVal robotStore As Boolean, ByVal isoLang As Byte)
+      ' This call is required by the designer.
+      InitializeComponent()
+
+      myMail = xMail
+      bLang = isoLang
+      If isoLang = 1 Then
+         _btnStore.Text = "Store"
+         _btnClose.Text = "Close"
+         _chkSelective.Text = "Selective lists"
+      End If
+      Me.Text = "MailConnect - " & _currentConfig._configName
+      ' OKCLOSEONLY hides the button that stores without closing the mask.
+      _btnStore.Visible = Not _currentConfig._ShowOnlyOkCLose
+      _chkSelective.Visible = Not _currentConfig._hideSelective
+      _chkSelective.Checked = _currentConfig._onlySelectives.Contains("TRUE")
+
+      ' Without lengths in the configuration, mask, error text, length and type come from the
+      ' archive's store dialog.
+      If Not _currentConfig._newPropsSet Then
+         myDocuWare.Connect()
+         myDocuWare.FillNewFieldProps()
+      End If
+      AddFields()
+      ' A query marked SQLONENTER waits until its field is entered, unless nobody will enter it.
+      For Each cbx As ComboBox In myBoxes
+         Dim f As myDocuWare.DocuWareField = cbx.Tag
+         If f._SQLQuery <> "" AndAlso (robotStore OrElse Not f._SQLonEnter) Then RunSQL(cbx)
+      Next
+
+      If robotStore Then
+         If DoStore() Then
+            Me.DialogResult = Windows.Forms.DialogResult.OK
+         Else
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+         End If
+      Else
+         Me.ShowDialog()
+      End If
+   End Sub
+
+   Private Function T(ByVal sEnglish As String, ByVal sGerman As String) As String
+      If bLang = 1 Then Return sEnglish
+      Return sGerman
+   End Function
+
+   Private Shared Function FieldTitle(ByVal f As myDocuWare.DocuWareField) As String
+      If f._FieldLabel <> "" Then Return f._FieldLabel
+      Return f._FieldName
+   End Function
+
+   ''' <summary>
+   ''' One row per storage-mask field: its label and a combo box named after the archive field,
+   ''' disabled when read-only and coloured with BACKCOLOR when it must be filled. Keyword fields
+   ''' get a button that opens fKeyWord.
+   ''' </summary>
+   Private Sub AddFields()
+      Dim y As Integer = 6
+      For Each f As myDocuWare.DocuWareField In _currentConfig.myFields
+         If Not f._IsStorageMask Then Continue For
+         Dim lbl As New Label With {.Name = "lbl" & f._FieldName, .Text = FieldTitle(f), .Location = New Point(6, y + 3), .Size = New Size(150, 20)}
+         Dim cbx As New ComboBox With {.Name = f._FieldName, .Tag = f, .Sorted = _currentConfig._AutoSort, .Enabled = Not f._IsReadOnly,
+            .Location = New Point(160, y), .Width = Panel1.ClientSize.Width - 200, .Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right}
+         cbx.Text = f._FieldValue
+         If f._IsMustBeFilled Then
+            Try
+               cbx.BackColor = ColorTranslator.FromHtml(_currentConfig._colorOnMandatory)
+            Catch ex As Exception
+               cbx.BackColor = Color.White
+            End Try
+         End If
+         AddHandler cbx.DropDown, AddressOf LoadList
+         AddHandler cbx.Enter, AddressOf FieldEnter
+         AddHandler cbx.Leave, AddressOf FieldLeave
+         Panel1.Controls.Add(lbl)
+         Panel1.Controls.Add(cbx)
+         If f._IsKeyWord Then
+            Dim btn As New Button With {.Name = "btn" & f._FieldName, .Text = "...", .Tag = cbx, .Enabled = Not f._IsReadOnly,
+               .Location = New Point(cbx.Right + 4, y - 1), .Size = New Size(28, 23), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
+            AddHandler btn.Click, AddressOf KeyWordClick
+            Panel1.Controls.Add(btn)
+         End If
+         myBoxes.Add(cbx)
+         y += 27
+      Next
+      Me.ClientSize = New Size(Me.ClientSize.Width, Math.Min(y, 540) + 45)
+   End Sub
+
+   ''' <summary>
+   ''' Fills a drop-down with the values stored in the archive (not with PREVENTSELECTION, nor for a
+   ''' query field with NODWRLONSQL, which keeps its query results). A selective list is narrowed by
+   ''' the other selective fields' entries, any other list by the field's own entry.
+   ''' </summary>
+   Private Sub LoadList(ByVal sender As Object, ByVal e As EventArgs)
+      Dim cbx As ComboBox = sender
+      Dim f As myDocuWare.DocuWareField = cbx.Tag
+      If _currentConfig._preventSelection Then Return
+      If f._SQLQuery <> "" AndAlso _currentConfig._disableResultListOnSql Then Return
+
+      Dim cond As New myDocuWare.DocuWareFields
+      For Each other As ComboBox In myBoxes
+         Dim o As myDocuWare.DocuWareField = other.Tag
+         If other.Text = "" Then Continue For
+         If (_chkSelective.Checked AndAlso o IsNot f AndAlso Not o._IsNotSelektiv) OrElse (Not _chkSelective.Checked AndAlso o Is f) Then
+            cond.Add(New myDocuWare.DocuWareField With {._FieldName = o._FieldName, ._FieldValue = other.Text})
+         End If
+      Next
+      Dim sText As String = cbx.Text
+      cbx.Items.Clear()
+      For Each s As String In myDocuWare.GetSelectList(f._FieldName, cond, _chkSelective.Checked)
+         cbx.Items.Add(s)
+      Next
+      cbx.Text = sText
+   End Sub
+
+   Private Sub FieldEnter(ByVal sender As Object, ByVal e As EventArgs)
+      Dim cbx As ComboBox = sender
+      sEnterText = cbx.Text
+      If CType(cbx.Tag, myDocuWare.DocuWareField)._SQLonEnter Then RunSQL(cbx)
+   End Sub
+
+   ''' <summary>
+   ''' A changed entry reloads the queries that name the field as {FIELD}, or all queries with
+   ''' RELOADALLSQL.
+   ''' </summary>
+   Private Sub FieldLeave(ByVal sender As Object, ByVal e As EventArgs)
+      Dim cbx As ComboBox = sender
+      If cbx.Text = sEnterText Then Return
+      Dim sKey As String = "{" & CType(cbx.Tag, myDocuWare.DocuWareField)._FieldName.ToUpper & "}"
+      For Each other As ComboBox In myBoxes
+         Dim o As myDocuWare.DocuWareField = other.Tag
+         If other IsNot cbx AndAlso o._SQLQuery <> "" AndAlso (_currentConfig._reloadAllSql OrElse o._SQLQuery.ToUpper.Contains(sKey)) Then RunSQL(other)
+      Next
+   End Sub
+
+   ''' <summary>
+   ''' Runs the field's query on the connection of its SQLTYPE (0 SQL Server, 1 MySQL, 2 ODBC, 3 OLE
+   ''' DB). {FIELD}, {@EmailAddress}, {@EmailDomain} and %USERNAME% are passed as parameters. The
+   ''' rows become the drop-down; the first row becomes the value unless the value is among them.
+   ''' </summary>
+   Private Sub RunSQL(ByVal cbx As ComboBox)
+      Dim f As myDocuWare.DocuWareField = cbx.Tag
+      Dim iType As Integer = Val(f._SQLType)
+      Dim values As New ArrayList
+      Dim sQuery As String = System.Text.RegularExpressions.Regex.Replace(f._SQLQuery, "\{[^{}]+\}|%USERNAME%",
+         Function(m As System.Text.RegularExpressions.Match) SqlParam(m.Value, values, iType < 2))
+
+      Dim res As ArrayList
+      Select Case iType
+         Case 1 : res = cSQL.executeSQLmysql(f._SQLConnection, sQuery)
+         Case 2 : res = cSQL.executeSQLODbc(f._SQLConnection, sQuery)
+         Case 3 : res = cSQL.executeSQLOleDb(f._SQLConnection, sQuery)
+         Case Else : res = cSQL.executeSQLsql(f._SQLConnection, sQuery)
+      End Select
+      If res Is Nothing OrElse res.Count = 0 Then Return
+      cbx.Items.Clear()
+      cbx.Items.AddRange(res.ToArray)
+      If Not res.Contains(cbx.Text) Then cbx.Text = res(0)
+   End Sub
+
+   ''' <summary>
+   ''' Adds the placeholder's value to values and returns its marker, @pN for SQL Server and MySQL,
+   ''' ? for ODBC and OLE DB. An unknown placeholder stays as written.
+   ''' </summary>
+   Private Function SqlParam(ByVal sName As String, ByVal values As ArrayList, ByVal bNamed As Boolean) As String
+      Dim sValue As String = Nothing
+      Select Case sName.ToUpper
+         Case "%USERNAME%" : sValue = My.User.Name
+         Case "{@EMAILADDRESS}" : sValue = _MailSenderAddress
+         Case "{@EMAILDOMAIN}" : sValue = _MailDomain
+         Case Else
+            For Each f As myDocuWare.DocuWareField In _currentConfig.myFields
+               If "{" & f._FieldName.ToUpper & "}" = sName.ToUpper Then
+                  sValue = f._FieldValue
+                  Dim cbx As ComboBox = myBoxes.Find(Function(b) b.Tag Is f)
+                  If cbx IsNot Nothing Then sValue = cbx.Text
+                  Exit For
+               End If
+            Next
+      End Select
+      If sValue Is Nothing Then Return sName
+      values.Add(sValue)
+      If bNamed Then Return "@p" & (values.Count - 1)
+      Return "?"
+   End Function
+
+   ''' <summary>
+   ''' fKeyWord writes keyWords only when its list is taken over, so its Cancel leaves the old
+   ''' value.
+   ''' </summary>
+   Private Sub KeyWordClick(ByVal sender As Object, ByVal e As EventArgs)
+      Dim cbx As ComboBox = sender.Tag
+      keyWords = cbx.Text
+      Using fk As New fKeyWord(cbx.Text, CType(cbx.Tag, myDocuWare.DocuWareField)._FieldName, bLang)
+         fk.ShowDialog(Me)
+      End Using
+      cbx.Text = keyWords
+   End Sub
+
+   ''' <summary>
+   ''' Checks every entry and stops at the first fault with a message: mandatory, a date in the
+   ''' configured culture, the dialog's mask with its error text, the field length and, with
+   ''' ONLYSELECTLIST, a value of the archive's select list.
+   ''' </summary>
+   Private Function CheckFields() As Boolean
+      For Each cbx As ComboBox In myBoxes
+         Dim f As myDocuWare.DocuWareField = cbx.Tag
+         Dim s As String = cbx.Text
+         Dim sErr As String = ""
+         Dim d As Date
+         Dim iLen As Integer = f._fieldLength
+         If iLen <= 0 Then iLen = myDocuWare.GetFieldLength(f._FieldName)
+
+         If s = "" Then
+            If f._IsMustBeFilled Then sErr = T("Please fill in the field ""{0}"".", "Bitte füllen Sie das Feld ""{0}"" aus.")
+         ElseIf f._IsDate OrElse f._dwFieldType = DocuWare.Platform.ServerClient.DWFieldType.Date OrElse f._dwFieldType = DocuWare.Platform.ServerClient.DWFieldType.DateTime Then
+            If Not Date.TryParse(s, myCult, Globalization.DateTimeStyles.None, d) Then sErr = T("The field ""{0}"" needs a valid date.", "Das Feld ""{0}"" benötigt ein gültiges Datum.")
+         ElseIf f._RegEx <> "" AndAlso Not System.Text.RegularExpressions.Regex.IsMatch(s, "^(?:" & f._RegEx & ")$") Then
+            sErr = f._RegExError
+            If sErr = "" Then sErr = T("The value of ""{0}"" does not match its mask.", "Der Wert im Feld ""{0}"" entspricht nicht der Maske.")
+         ElseIf iLen > 0 AndAlso s.Length > iLen Then
+            sErr = T("The field ""{0}"" takes at most {1} characters.", "Das Feld ""{0}"" erlaubt höchstens {1} Zeichen.")
+         ElseIf f._IsOnlySelectList AndAlso Not InSelectList(f, s) Then
+            sErr = T("The field ""{0}"" only takes values of its select list.", "Das Feld ""{0}"" erlaubt nur Werte aus der Auswahlliste.")
+         End If
+
+         If sErr <> "" Then
+            TopMostMsgBox.Show(String.Format(sErr, FieldTitle(f), iLen), "MailConnect")
+            cbx.Focus()
+            Return False
+         End If
+      Next
+      Return True
+   End Function
+
+   Private Shared Function InSelectList(ByVal f As myDocuWare.DocuWareField, ByVal s As String) As Boolean
+      Dim cond As New myDocuWare.DocuWareFields
+      cond.Add(New myDocuWare.DocuWareField With {._FieldName = f._FieldName, ._FieldValue = s})
+      For Each v As String In myDocuWare.GetSelectList(f._FieldName, cond, False)
+         If v = s Then Return True
+      Next
+      Return False
+   End Function
+
+   ''' <summary>
+   ''' Checks the entries, takes them over into the fields (in upper case where the file cabinet
+   ''' wants it; read-only fields keep their value) and stores.
+   ''' </summary>
+   Private Function DoStore() As Boolean
+      If Not CheckFields() Then Return False
+      Dim bUpper As Boolean = False
+      Try
+         bUpper = myDocuWare.IndexAllUpper()
+      Catch ex As Exception
+      End Try
+      For Each cbx As ComboBox In myBoxes
+         Dim f As myDocuWare.DocuWareField = cbx.Tag
+         If f._IsReadOnly Then Continue For
+         If bUpper Then cbx.Text = cbx.Text.ToUpper
+         f._FieldValue = cbx.Text
+      Next
+      Return StoreFiles()
+   End Function
+
+   ''' <summary>
+   ''' Exports the mail in its configured format and the attachments that pass the filter and the
+   ''' minimum size, and stores them as one document, or each as its own with SEPERATEFILES. Sets
+   ''' wasStored, wasEmailStored, wasAttachment and keeps storedDocIDMSG of the mail's document.
+   ''' </summary>
+   Private Function StoreFiles() As Boolean
+      Dim sPath As String = IO.Path.GetTempPath & "MailConnect\"
+      Dim sFiles As New List(Of String)
+      Dim sAttach As New Dictionary(Of String, String)
+      Try
+         Try
+            IO.Directory.Delete(sPath, True)
+         Catch ex As Exception
+         End Try
+         IO.Directory.CreateDirectory(sPath)
+
+         ' The mail is exported first, so an attachment of the same name is the one renamed.
+         Dim sMail As String = ""
+         If _currentConfig._SaveMail Then sMail = ExportMail(sPath)
+         If _currentConfig._SaveAttachments Then
+            For i As Integer = 1 To myMail.Attachments.Count
+               Dim att As Object = myMail.Attachments(i)
+               Dim sDisplay As String = att.DisplayName
+               If sDisplay = "" Then sDisplay = att.FileName
+               If att.Size < _currentConfig._minAttachSize * 1000 Then Continue For
+               If _currentConfig._UseAttachmentSearchPattern AndAlso _currentConfig._AttachmentSearchPattern <> "" AndAlso Not cStringCompare.myCompare(sDisplay, _currentConfig._AttachmentSearchPattern) Then Continue For
+               Dim sName As String = IO.Path.GetFileName(CStr(att.FileName))
+               Dim sFile As String = sPath & sName
+               Dim n As Integer = 1
+               While IO.File.Exists(sFile)
+                  sFile = sPath & n & "_" & sName
+                  n += 1
+               End While
+               att.SaveAsFile(sFile)
+               sFiles.Add(sFile)
+               sAttach(sFile) = att.FileName
+            Next
+         End If
+         If sMail <> "" Then sFiles.Insert(If(_currentConfig._MailAtEnd, sFiles.Count, 0), sMail)
+         If sFiles.Count = 0 Then Return wasStored
+
+         Dim sParts As New List(Of String())
+         If _currentConfig._storeSeperate Then
+            For Each s As String In sFiles
+               sParts.Add(New String() {s})
+            Next
+         Else
+            sParts.Add(sFiles.ToArray)
+         End If
+         Dim bOK As Boolean = True
+         Dim sDocMSG As String = ""
+         For Each sPart As String() In sParts
+            If Not myDocuWare.StoreGAPI(sPart, _currentConfig.myFields, Array.IndexOf(sPart, sMail) >= 0) Then
+               bOK = False
+               Continue For
+            End If
+            wasStored = True
+            For Each s As String In sPart
+               If s = sMail Then
+                  wasEmailStored = True
+                  sDocMSG = storedDocIDMSG
+               Else
+                  wasAttachment.Add(sAttach(s))
+               End If
+            Next
+         Next
+         ' Each store clears storedDocIDMSG, so the mail's document ID is put back.
+         If sDocMSG <> "" Then storedDocIDMSG = sDocMSG
+         Return bOK
+      Catch ex As Exception
+         If _dL Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
+         If Not SuperSilent Then TopMostMsgBox.Show("Save Email Error - " & ex.Message)
+         Return False
+      End Try
+   End Function
+
+   ''' <summary>
+   ''' Writes the mail into sPath as MAILFORMAT asks (0 MSG, 1 PDF, 2 PDF/A, 3 PDF with the MSG
+   ''' embedded) and returns the file to store.
+   ''' </summary>
+   Private Function ExportMail(ByVal sPath As String) As String
+      Dim iFormat As Integer = _currentConfig._MailFormat
+      If iFormat = 0 Or iFormat = 3 Then myMail.SaveAs(sPath & "email.msg", Microsoft.Office.Interop.Outlook.OlSaveAsType.olMSG)
+      If iFormat = 0 Then Return sPath & "email.msg"
+      If myMail.BodyFormat <> Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML Then
+         myMail.BodyFormat = Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML
+         myMail.HTMLBody = Replace(myMail.Body, vbNewLine, "<br>")
+         myMail.Save()
+      End If
+      Dim sHtml As String = sPath & GetUniqueName() & "email.html"
+      myMail.SaveAs(sHtml, Microsoft.Office.Interop.Outlook.OlSaveAsType.olHTML)
+      Dim PDF As New cPDF
+      PDF.ConvertPDF(sHtml, iFormat = 2, iFormat = 3)
+      Return sPath & "email.pdf"
+   End Function
+
+   Private Sub _btnOK_Click(sender As Object, e As EventArgs) Handles _btnOK.Click
+      If DoStore() Then Me.DialogResult = Windows.Forms.DialogResult.OK
+   End Sub
+
+   Private Sub _btnStore_Click(sender As Object, e As EventArgs) Handles _btnStore.Click
+      DoStore()
+   End Sub
+
+End Class
