@@ -70,42 +70,43 @@ Partial Public Class fMain
     End Sub
     ''' <summary>
     ''' Clears error texts and resets icon alignment for the direct children of G2 to G10 before a
-    ''' new validation.
+    ''' new validation. Under Mono the error icons are UserControls added to the same group, so
+    ''' they are left out, and a copy of the list is walked while the provider adds them.
     ''' </summary>
     Private Sub ResetErrorProvider()
-        For Each incc In G2.Controls
+        For Each incc In G2.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G3.Controls
+        For Each incc In G3.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G4.Controls
+        For Each incc In G4.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G5.Controls
+        For Each incc In G5.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G6.Controls
+        For Each incc In G6.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G7.Controls
+        For Each incc In G7.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G8.Controls
+        For Each incc In G8.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G9.Controls
+        For Each incc In G9.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
-        For Each incc In G10.Controls
+        For Each incc In G10.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
             ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
             ErrorProvider1.SetError(incc, "")
         Next
@@ -120,10 +121,10 @@ Partial Public Class fMain
         If _UseWinAuth.Checked = False And (_User.TextLength = 0 Or _Pass.TextLength = 0) Then
             If isoLang = 1 Then
                 If _User.Text = "" Then ErrorProvider1.SetError(_User, "Enter your DocuWare username and password or activate the windows authentication")
-                If _Pass.Text = "" Then ErrorProvider1.SetError(_User, "Enter your DocuWare username and password or activate the windows authentication")
+                If _Pass.Text = "" Then ErrorProvider1.SetError(_Pass, "Enter your DocuWare username and password or activate the windows authentication")
             Else
                 If _User.Text = "" Then ErrorProvider1.SetError(_User, "Geben Sie entweder Benutzer und Passwort ein oder aktivieren Sie die Windows Authentifizierung")
-                If _Pass.Text = "" Then ErrorProvider1.SetError(_User, "Geben Sie entweder Benutzer und Passwort ein oder aktivieren Sie die Windows Authentifizierung")
+                If _Pass.Text = "" Then ErrorProvider1.SetError(_Pass, "Geben Sie entweder Benutzer und Passwort ein oder aktivieren Sie die Windows Authentifizierung")
             End If
             Return False
         End If
@@ -364,15 +365,15 @@ Partial Public Class fMain
 
         Dim sAutoUpdate As String = ""
         Try
-            Dim key2 As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False)
+            Dim key2 As Microsoft.Win32.RegistryKey = If(My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False), My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect", False))
             If Not key2 Is Nothing Then
                 sAutoUpdate = CStr(key2.GetValue("AutoUpdate"))
             End If
         Catch ex As Exception
         End Try
-        ' A null value leaves bAutoUpdate False. An empty string, including when the MailConnect3
-        ' key is missing, or any other value except "false" in any case, turns automatic updates
-        ' on.
+        ' AutoUpdate is read where the menu writes it: MailConnect3, else MailConnect. A null value
+        ' leaves bAutoUpdate False. An empty string, including when neither key exists, or any other
+        ' value except "false" in any case, turns automatic updates on.
         If Not sAutoUpdate Is Nothing Then
             If Not sAutoUpdate.ToUpper = "FALSE" Then
                 bAutoUpdate = True

@@ -88,7 +88,7 @@ Partial Public Class fMain
                 _sqlConnection.Text = myDoc._SQLConnection
                 _sqlType.SelectedIndex = myDoc._SQLType
                 _sqlOnFocus.Checked = myDoc._SQLonEnter
-                _fDWFieldType.Text = myDoc._dwFieldType
+                _fDWFieldType.Text = myDoc._dwFieldType.ToString
                 _fDWFieldLength.Text = myDoc._fieldLength
                 ' RemoveEntry clears and replaces myFields, which this loop is enumerating, so the
                 ' loop must stop right after it. Editing a field works as remove-then-re-add:

@@ -146,12 +146,12 @@ Partial Public Class fMain
                 ' LENGTH and DWTYPE are optional. A missing or non-numeric value leaves the
                 ' field's default.
                 Try
-                    _myField._fieldLength = CInt(oSetting.GetSetting("LENGTH", "myfield" & sField))
+                    _myField._fieldLength = CInt(oSetting.GetSetting("LENGTH", "myField" & sField))
                 Catch ex As Exception
 
                 End Try
                 Try
-                    _myField._dwFieldType = CInt(oSetting.GetSetting("DWTYPE", "myfield" & sField))
+                    _myField._dwFieldType = CInt(oSetting.GetSetting("DWTYPE", "myField" & sField))
                 Catch ex As Exception
                 End Try
 
@@ -367,9 +367,9 @@ Partial Public Class fMain
         isoLang = 0
         Try
             If My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False) IsNot Nothing Then
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3").SetValue("Language", isoLang, RegistryValueKind.String)
+                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3").SetValue("Language", isoLang.ToString, RegistryValueKind.String)
             Else
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("Language", isoLang, RegistryValueKind.String)
+                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("Language", isoLang.ToString, RegistryValueKind.String)
             End If
         Catch ex As Exception
         End Try
@@ -383,9 +383,9 @@ Partial Public Class fMain
         isoLang = 1
         Try
             If My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False) IsNot Nothing Then
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3").SetValue("Language", isoLang, RegistryValueKind.String)
+                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3").SetValue("Language", isoLang.ToString, RegistryValueKind.String)
             Else
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("Language", isoLang, RegistryValueKind.String)
+                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("Language", isoLang.ToString, RegistryValueKind.String)
             End If
         Catch ex As Exception
         End Try
@@ -452,9 +452,9 @@ Partial Public Class fMain
         End Select
         Try
             If My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False) IsNot Nothing Then
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3").SetValue("Language", isoLang, RegistryValueKind.String)
+                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3").SetValue("Language", isoLang.ToString, RegistryValueKind.String)
             Else
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("Language", isoLang, RegistryValueKind.String)
+                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("Language", isoLang.ToString, RegistryValueKind.String)
             End If
         Catch ex As Exception
         End Try

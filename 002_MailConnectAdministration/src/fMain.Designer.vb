@@ -314,9 +314,6 @@ Partial Class fMain
         Me.TabPage1.Controls.Add(Me._G1)
         Me.TabPage1.Controls.Add(Me.GroupBox1)
         Me.TabPage1.Controls.Add(Me.G2)
-        Me.ErrorProvider1.SetError(Me.TabPage1, resources.GetString("TabPage1.Error"))
-        Me.ErrorProvider1.SetIconAlignment(Me.TabPage1, CType(resources.GetObject("TabPage1.IconAlignment"), System.Windows.Forms.ErrorIconAlignment))
-        Me.ErrorProvider1.SetIconPadding(Me.TabPage1, CType(resources.GetObject("TabPage1.IconPadding"), Integer))
         Me.TabPage1.Name = "TabPage1"
         Me.ToolTip1.SetToolTip(Me.TabPage1, resources.GetString("TabPage1.ToolTip"))
         Me.TabPage1.UseVisualStyleBackColor = True
@@ -657,9 +654,6 @@ Partial Class fMain
         resources.ApplyResources(Me.TabPage4, "TabPage4")
         Me.TabPage4.Controls.Add(Me.G9)
         Me.TabPage4.Controls.Add(Me.G8)
-        Me.ErrorProvider1.SetError(Me.TabPage4, resources.GetString("TabPage4.Error"))
-        Me.ErrorProvider1.SetIconAlignment(Me.TabPage4, CType(resources.GetObject("TabPage4.IconAlignment"), System.Windows.Forms.ErrorIconAlignment))
-        Me.ErrorProvider1.SetIconPadding(Me.TabPage4, CType(resources.GetObject("TabPage4.IconPadding"), Integer))
         Me.TabPage4.Name = "TabPage4"
         Me.ToolTip1.SetToolTip(Me.TabPage4, resources.GetString("TabPage4.ToolTip"))
         Me.TabPage4.UseVisualStyleBackColor = True
@@ -1042,9 +1036,6 @@ Partial Class fMain
         Me.TabPage2.Controls.Add(Me.G5)
         Me.TabPage2.Controls.Add(Me.G4)
         Me.TabPage2.Controls.Add(Me.G3)
-        Me.ErrorProvider1.SetError(Me.TabPage2, resources.GetString("TabPage2.Error"))
-        Me.ErrorProvider1.SetIconAlignment(Me.TabPage2, CType(resources.GetObject("TabPage2.IconAlignment"), System.Windows.Forms.ErrorIconAlignment))
-        Me.ErrorProvider1.SetIconPadding(Me.TabPage2, CType(resources.GetObject("TabPage2.IconPadding"), Integer))
         Me.TabPage2.Name = "TabPage2"
         Me.ToolTip1.SetToolTip(Me.TabPage2, resources.GetString("TabPage2.ToolTip"))
         Me.TabPage2.UseVisualStyleBackColor = True
@@ -1437,9 +1428,6 @@ Partial Class fMain
         '
         resources.ApplyResources(Me.TabPage3, "TabPage3")
         Me.TabPage3.Controls.Add(Me.G7)
-        Me.ErrorProvider1.SetError(Me.TabPage3, resources.GetString("TabPage3.Error"))
-        Me.ErrorProvider1.SetIconAlignment(Me.TabPage3, CType(resources.GetObject("TabPage3.IconAlignment"), System.Windows.Forms.ErrorIconAlignment))
-        Me.ErrorProvider1.SetIconPadding(Me.TabPage3, CType(resources.GetObject("TabPage3.IconPadding"), Integer))
         Me.TabPage3.Name = "TabPage3"
         Me.ToolTip1.SetToolTip(Me.TabPage3, resources.GetString("TabPage3.ToolTip"))
         Me.TabPage3.UseVisualStyleBackColor = True

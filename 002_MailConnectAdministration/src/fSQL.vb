@@ -244,7 +244,7 @@ Public Class fSQL
         Dim sc As Integer = _txtQuery.SelectionStart
         Dim sField As String = _dwFields.Text
         _txtQuery.Text = _txtQuery.Text.Substring(0, _txtQuery.SelectionStart) & "{" & sField & "}" & _txtQuery.Text.Substring(_txtQuery.SelectionStart + _txtQuery.SelectionLength)
-        _txtQuery.SelectionStart = sc + sField.Length
+        _txtQuery.SelectionStart = sc + sField.Length + 2
     End Sub
 
     Private Sub _txtConnectionString_TextChanged(sender As Object, e As EventArgs) Handles _txtConnectionString.TextChanged
