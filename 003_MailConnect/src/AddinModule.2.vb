@@ -39,7 +39,7 @@ Partial Public Class AddinModule
                     For Each folder As String In config._FoldersToMonitor
                         If bAbort Then Exit For
                         Try
-                            Dim osefolder = GetFolder(folder)
+                            Dim osefolder = GetFolder(resolvePlacholderInFolder(folder))
                             If osefolder IsNot Nothing Then
                                 ' A False result from WorkFolder lets the user stop all further
                                 ' folders; answering No continues with the next one.
@@ -100,6 +100,40 @@ Partial Public Class AddinModule
 
     Private Sub ConfigChange(ByVal sender As Object) Handles AdxCommandBarDropDownList1.Change
         mMail.SetCurrentConfig(Me.AdxCommandBarDropDownList1.Text)
+    End Sub
+
+    Private Sub RibbonOpen(ByVal sender As Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As Boolean) Handles AdxRibbonButton2.OnClick
+        ClickOpen(sender)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the stored document of the first selected mail from what the store wrote into its
+    ''' BillingInformation: "URL or file cabinet||document ID or MD5:hash||field", looked up with
+    ''' the chosen configuration; a document filed in a web basket cannot be opened. The download
+    ''' is shown with the program the system has for it.
+    ''' </summary>
+    Private Sub ClickOpen(ByVal sender As Object) Handles AdxCommandBarButton2.Click
+        Try
+            If Me.HostMajorVersion >= 14 Then
+                Call mMail.SetCurrentConfig(Me.AdxRibbonDropDown1.Items(Me.AdxRibbonDropDown1.SelectedItemIndex).AsRibbonItem.Caption)
+            Else
+                Call mMail.SetCurrentConfig(Me.AdxCommandBarDropDownList1.Text)
+            End If
+            Dim sParts() As String = Split(Me.OutlookApp.ActiveExplorer.Selection(1).BillingInformation & "||||", "||")
+            Dim sFile As String
+            If _currentConfig._myWBGUID <> "" Then
+                sFile = myDocuWare.OpenDocID("", "WebBasket")
+            ElseIf sParts(1).StartsWith("MD5:") Then
+                sFile = myDocuWare.Open(sParts(0), sParts(2), Mid(sParts(1), 5))
+            Else
+                sFile = myDocuWare.OpenDocID("", sParts(1))
+            End If
+            If sFile <> "" Then Process.Start(sFile)
+        Catch ex As Exception
+            If _dL Then cLogger.log(ex.StackTrace & vbCrLf & ex.Message)
+        Finally
+            myDocuWare.Dispose()
+        End Try
     End Sub
 
 

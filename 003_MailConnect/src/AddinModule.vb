@@ -542,7 +542,7 @@ Partial Public Class AddinModule
             Dim myLic As New SecuLib.cLic
 
             If myLic.Init(1203, isoLang, False) Then
-                If Not myLic.Activate(_LicString) Then
+                If Not myLic.Activate(sLicKey) Then
                     bLic = False
                 Else
                     bLic = True

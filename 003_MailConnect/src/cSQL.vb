@@ -6,11 +6,23 @@ Imports System.Data.Odbc
 ''' <summary>
 ''' Four variants of one routine, for OLE DB, ODBC, SQL Server and MySQL. Each returns the first
 ''' column of every row as a string, "col0 (col1)" with bWithType, capped at limitSQL rows; an
-''' empty query only opens the connection. On failure it shows a message and returns Nothing.
+''' empty query only opens the connection. sValues are bound as parameters @p0, @p1, ... (by
+''' position for ODBC and OLE DB). On failure it shows a message and returns Nothing.
 ''' </summary>
 Public Class cSQL
 
-   Friend Shared Function executeSQLOleDb(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
+   ''' <summary>Binds sValues as the parameters @p0, @p1, ... of the command.</summary>
+   Private Shared Sub AddValues(ByVal cmd As System.Data.IDbCommand, ByVal sValues As ArrayList)
+      If sValues Is Nothing Then Return
+      For i As Integer = 0 To sValues.Count - 1
+         Dim p As System.Data.IDbDataParameter = cmd.CreateParameter()
+         p.ParameterName = "@p" & i
+         p.Value = sValues(i)
+         cmd.Parameters.Add(p)
+      Next
+   End Sub
+
+   Friend Shared Function executeSQLOleDb(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False, Optional ByVal sValues As ArrayList = Nothing) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -27,6 +39,7 @@ Public Class cSQL
          Dim sSQL As String
          sSQL = sQuery
          olecmd = New System.Data.OleDb.OleDbCommand(sSQL, olecon)
+         AddValues(olecmd, sValues)
          oleReader = olecmd.ExecuteReader()
          count = 0
          ' count is raised before the check, so at most limitSQL rows are kept. With limitSQL 100,
@@ -61,7 +74,7 @@ Public Class cSQL
 
    End Function
 
-   Friend Shared Function executeSQLODbc(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
+   Friend Shared Function executeSQLODbc(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False, Optional ByVal sValues As ArrayList = Nothing) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -78,6 +91,7 @@ Public Class cSQL
          Dim sSQL As String
          sSQL = sQuery
          olecmd = New System.Data.Odbc.OdbcCommand(sSQL, olecon)
+         AddValues(olecmd, sValues)
          oleReader = olecmd.ExecuteReader()
          count = 0
          ' Same row limit as executeSQLOleDb.
@@ -109,7 +123,7 @@ Public Class cSQL
 
    End Function
 
-   Friend Shared Function executeSQLsql(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
+   Friend Shared Function executeSQLsql(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False, Optional ByVal sValues As ArrayList = Nothing) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -125,6 +139,7 @@ Public Class cSQL
          Dim sSQL As String
          sSQL = sQuery
          oleCmd = New SqlClient.SqlCommand(sSQL, oleCon)
+         AddValues(oleCmd, sValues)
          oleReader = oleCmd.ExecuteReader()
          count = 0
          ' Same row limit as executeSQLOleDb.
@@ -154,7 +169,7 @@ Public Class cSQL
 
    End Function
 
-   Friend Shared Function executeSQLmysql(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False) As ArrayList
+   Friend Shared Function executeSQLmysql(ByVal sConn As String, ByVal sQuery As String, Optional ByVal bWithType As Boolean = False, Optional ByVal sValues As ArrayList = Nothing) As ArrayList
 
       Dim count As Integer
       Dim strings As New ArrayList
@@ -169,6 +184,7 @@ Public Class cSQL
          Dim sSQL As String
          sSQL = sQuery
          oleCmd = New MySqlClient.MySqlCommand(sSQL, oleCon)
+         AddValues(oleCmd, sValues)
          oleReader = oleCmd.ExecuteReader()
          count = 0
          ' Same row limit as executeSQLOleDb.

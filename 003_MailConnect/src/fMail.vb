@@ -149,8 +149,9 @@ Public Class fMail
 
    ''' <summary>
    ''' Runs the field's query on the connection of its SQLTYPE (0 SQL Server, 1 MySQL, 2 ODBC, 3 OLE
-   ''' DB). {FIELD}, {@EmailAddress}, {@EmailDomain} and %USERNAME% are passed as parameters. The
-   ''' rows become the drop-down; the first row becomes the value unless the value is among them.
+   ''' DB). {FIELD}, {@EmailAddress} and {@EmailDomain} (of the sender, or of the recipient of a sent
+   ''' mail) and %USERNAME% are passed as parameters. The rows become the drop-down; the first row
+   ''' becomes the value unless the value is among them.
    ''' </summary>
    Private Sub RunSQL(ByVal cbx As ComboBox)
       Dim f As myDocuWare.DocuWareField = cbx.Tag
@@ -161,10 +162,10 @@ Public Class fMail
 
       Dim res As ArrayList
       Select Case iType
-         Case 1 : res = cSQL.executeSQLmysql(f._SQLConnection, sQuery)
-         Case 2 : res = cSQL.executeSQLODbc(f._SQLConnection, sQuery)
-         Case 3 : res = cSQL.executeSQLOleDb(f._SQLConnection, sQuery)
-         Case Else : res = cSQL.executeSQLsql(f._SQLConnection, sQuery)
+         Case 1 : res = cSQL.executeSQLmysql(f._SQLConnection, sQuery, False, values)
+         Case 2 : res = cSQL.executeSQLODbc(f._SQLConnection, sQuery, False, values)
+         Case 3 : res = cSQL.executeSQLOleDb(f._SQLConnection, sQuery, False, values)
+         Case Else : res = cSQL.executeSQLsql(f._SQLConnection, sQuery, False, values)
       End Select
       If res Is Nothing OrElse res.Count = 0 Then Return
       cbx.Items.Clear()
@@ -180,8 +181,8 @@ Public Class fMail
       Dim sValue As String = Nothing
       Select Case sName.ToUpper
          Case "%USERNAME%" : sValue = My.User.Name
-         Case "{@EMAILADDRESS}" : sValue = _MailSenderAddress
-         Case "{@EMAILDOMAIN}" : sValue = _MailDomain
+         Case "{@EMAILADDRESS}" : sValue = _MailUserAddress
+         Case "{@EMAILDOMAIN}" : sValue = Mid(_MailUserAddress, InStr(_MailUserAddress, "@") + 1)
          Case Else
             For Each f As myDocuWare.DocuWareField In _currentConfig.myFields
                If "{" & f._FieldName.ToUpper & "}" = sName.ToUpper Then

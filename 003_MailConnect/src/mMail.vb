@@ -493,7 +493,7 @@ Module mMail
                     ' it back.
                     isoLang = CByte(aSetting.GetSetting("LANGUAGE", "General"))
                     Try
-                        My.Computer.Registry.CurrentUser.CreateSubKey(sRegopath).SetValue("Language", isoLang, Microsoft.Win32.RegistryValueKind.String)
+                        My.Computer.Registry.CurrentUser.CreateSubKey(sRegopath).SetValue("Language", CStr(isoLang), Microsoft.Win32.RegistryValueKind.String)
                     Catch
                     End Try
 
@@ -593,18 +593,18 @@ Module mMail
                         End Try
 
                         Try
-                            aField._RegEx = CInt(aSetting.GetSetting("REGEX", "myField" & FieldEntry))
+                            aField._RegEx = aSetting.GetSetting("REGEX", "myField" & FieldEntry)
                         Catch ex As Exception
                         End Try
 
                         Try
-                            aField._RegExError = CInt(aSetting.GetSetting("REGEXERROR", "myField" & FieldEntry))
+                            aField._RegExError = aSetting.GetSetting("REGEXERROR", "myField" & FieldEntry)
                         Catch ex As Exception
                         End Try
 
 
                         Try
-                            aField._fieldType = CInt(aSetting.GetSetting("DWTYPE", "myField" & FieldEntry))
+                            aField._dwFieldType = CInt(aSetting.GetSetting("DWTYPE", "myField" & FieldEntry))
                         Catch ex As Exception
                         End Try
 
@@ -669,7 +669,7 @@ Module mMail
             cLogger.log("Culture=" & sLang.ToString)
             ' Writes under MailConnect3 only when that per-user key existed. Otherwise it creates
             ' or updates MailConnect.
-            My.Computer.Registry.CurrentUser.CreateSubKey(sRegopath).SetValue("Language", isoLang, Microsoft.Win32.RegistryValueKind.String)
+            My.Computer.Registry.CurrentUser.CreateSubKey(sRegopath).SetValue("Language", CStr(isoLang), Microsoft.Win32.RegistryValueKind.String)
         Catch
         End Try
 
@@ -763,12 +763,17 @@ Module mMail
 
 
     ''' <summary>
-    ''' LoadConfigs only fills _gapiPath while it is empty, so this must run before a reload for a
-    ''' changed GAPIPATH to take effect.
+    ''' Reads the GAPIPath that the settings page or a configuration mail stored. LoadConfigs only
+    ''' fills _gapiPath while it is empty, so without a stored path the first GAPIPATH of a reload
+    ''' takes effect.
     ''' </summary>
     Friend Sub GetGAPIPath()
 
         _gapiPath = ""
+        Try
+            _gapiPath = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect", False).GetValue("GAPIPath", "")
+        Catch
+        End Try
 
     End Sub
 

@@ -181,7 +181,7 @@ Partial Public Class mySettingsPage
             Try
                 ' Set Values.
 
-                My.Computer.Registry.CurrentUser.CreateSubKey(regPath).SetValue("Language", isoLang, RegistryValueKind.String)
+                My.Computer.Registry.CurrentUser.CreateSubKey(regPath).SetValue("Language", CStr(isoLang), RegistryValueKind.String)
             Catch
             End Try
 
