@@ -231,31 +231,13 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
     End Class
 
-    ''' <summary>The items a search found, counted from 1.</summary>
+    ''' <summary>The items a search found, counted from 1 like a selection.</summary>
     Public Class Results
-        Implements IEnumerable
-
-        Private ReadOnly mItems As List(Of Object)
+        Inherits Selection
 
         Friend Sub New(items As List(Of Object))
-            mItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Object
-            Get
-                Return mItems(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class Categories

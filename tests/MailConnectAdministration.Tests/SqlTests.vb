@@ -37,11 +37,15 @@ Public Class SqlTests
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
+    ''' <summary>The first reply of an answer given while fSQL is open: that dialog is being worked in.</summary>
+    Private ReadOnly InFSql As New Action(Of Form)(Sub(d) Return)
+
     ''' <summary>Types the value into the InputBox and confirms it.</summary>
     Private Function Type(value As String) As Action(Of Form)
         Return Sub(d)
                    Dim all = Function(c As Control) c.Controls.Cast(Of Control)()
-                   Dim box = all(d).Concat(all(d).SelectMany(all)).OfType(Of TextBox)().First()
+                   Dim box = all(d).Concat(all(d).SelectMany(all)).OfType(Of TextBox)().FirstOrDefault()
+                   If box Is Nothing Then d.Close() : Return
                    box.Text = value
                    CType(d.AcceptButton, Button).PerformClick()
                End Sub
@@ -73,7 +77,7 @@ Public Class SqlTests
                                          s._txtType.SelectedIndex = 1
                                          s._txtDatabase.Text = "mctest"
                                          s._txtConnectionString.Text = MySql.Replace("Pwd=mctest", "Pwd=wrong")
-                                         Gui.Answer("OK")
+                                         Gui.Answer(InFSql, "OK")
                                          s._btnTestConnect.PerformClick()
                                          Assert.Contains("Access denied", Gui.Seen.Last())
                                          Assert.False(s.G2.Enabled)
@@ -111,12 +115,13 @@ Public Class SqlTests
                                          Assert.Equal("select contact from  where id = ", s._txtQuery.Text)
                                          Assert.Equal(14, s._txtQuery.SelectionStart)
                                          s._txtQuery.SelectionStart = 20
+                                         ' Mono raises ItemClicked for a mouse click only, not for PerformClick.
                                          GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                                              Invoke(s.ContextMenuStrip1, {New ToolStripItemClickedEventArgs(table)})
                                          Assert.Equal("select contact from customers where id = ", s._txtQuery.Text)
                                          s._txtQuery.SelectionStart = s._txtQuery.Text.Length
-                                         s._dwFields.SelectedItem = "Subject"
-                                         Assert.Equal("select contact from customers where id = {Subject}", s._txtQuery.Text)
+                                         s._dwFields.SelectedItem = "SUBJECT"
+                                         Assert.Equal("select contact from customers where id = {SUBJECT}", s._txtQuery.Text)
                                          Assert.Equal(s._txtQuery.Text.Length, s._txtQuery.SelectionStart)
                                      End Sub)
                 End Sub)
@@ -126,20 +131,20 @@ Public Class SqlTests
     Public Sub TestQuery_AsksForThePlaceholdersAndOnlyARunQueryIsSaved()
         Gui.Run(Sub()
                     Dim f = Prepare()
-                    Const query = "select contact from customers where id = {Subject} and domain = '{@EmailDomain}'"
+                    Const query = "select contact from customers where id = {SUBJECT} and domain = '{@EmailDomain}'"
                     InSql(f, Sub(s)
                                  s._txtType.SelectedIndex = 1
                                  s._txtConnectionString.Text = MySql
                                  s._btnTestConnect.PerformClick()
                                  s._txtQuery.Text = "select nothing from customers"
-                                 Gui.Answer("OK")
+                                 Gui.Answer(InFSql, "OK")
                                  s._btnQuery.PerformClick()
                                  Assert.Contains("Unknown column", Gui.Seen.Last())
                                  Assert.False(s._btnSave.Enabled)
 
-                                 ' Unanswered, {Subject} would break the query.
+                                 ' Unanswered, {SUBJECT} would break the query.
                                  s._txtQuery.Text = query
-                                 Gui.Answer(Type("2"), Type("example.com"), "OK")
+                                 Gui.Answer(InFSql, Type("2"), Type("example.com"), "OK")
                                  s._btnQuery.PerformClick()
                                  Assert.Equal("The query syntax ist valid", Gui.Seen.Last())
                                  Assert.True(s._btnSave.Enabled)
@@ -164,7 +169,7 @@ Public Class SqlTests
                     f._sqlType.SelectedIndex = 1
                     f._sqlConnection.Text = MySql
                     ' The subquery returns three rows, an error, while %USERNAME% stands in the query.
-                    f._sqlQuery.Text = "select contact from customers where id = {Subject} and (select 1 from customers where '%USERNAME%' like '\%USERNAME\%') is null"
+                    f._sqlQuery.Text = "select contact from customers where id = {SUBJECT} and (select 1 from customers where '%USERNAME%' like '\%USERNAME\%') is null"
                     Gui.Answer(Type("2"), "OK")
                     f._btnSQLTest.PerformClick()
                     Assert.Equal("The SQL settings are valid", Gui.Seen.Last())
