@@ -157,8 +157,10 @@ Public Class fMail
       Dim f As myDocuWare.DocuWareField = cbx.Tag
       Dim iType As Integer = Val(f._SQLType)
       Dim values As New ArrayList
-      Dim sQuery As String = System.Text.RegularExpressions.Regex.Replace(f._SQLQuery, "\{[^{}]+\}|%USERNAME%",
-         Function(m As System.Text.RegularExpressions.Match) SqlParam(m.Value, values, iType < 2))
+      ' The admin program's test pastes the values into the text, so a query may quote them:
+      ' '{FIELD}' becomes a parameter as {FIELD} does.
+      Dim sQuery As String = System.Text.RegularExpressions.Regex.Replace(f._SQLQuery, "'(\{[^{}]+\}|%USERNAME%)'|\{[^{}]+\}|%USERNAME%",
+         Function(m As System.Text.RegularExpressions.Match) If(SqlParam(If(m.Groups(1).Success, m.Groups(1).Value, m.Value), values, iType < 2), m.Value))
 
       Dim res As ArrayList
       Select Case iType
@@ -175,7 +177,7 @@ Public Class fMail
 
    ''' <summary>
    ''' Adds the placeholder's value to values and returns its marker, @pN for SQL Server and MySQL,
-   ''' ? for ODBC and OLE DB. An unknown placeholder stays as written.
+   ''' ? for ODBC and OLE DB; Nothing for an unknown placeholder, which stays as written.
    ''' </summary>
    Private Function SqlParam(ByVal sName As String, ByVal values As ArrayList, ByVal bNamed As Boolean) As String
       Dim sValue As String = Nothing
@@ -193,7 +195,7 @@ Public Class fMail
                End If
             Next
       End Select
-      If sValue Is Nothing Then Return sName
+      If sValue Is Nothing Then Return Nothing
       values.Add(sValue)
       If bNamed Then Return "@p" & (values.Count - 1)
       Return "?"

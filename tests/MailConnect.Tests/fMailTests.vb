@@ -109,7 +109,7 @@ Public Class fMailTests
       Dim sql = Function(field As String, query As String) {"myField" & field & "/STORAGEMASK=TRUE", "myField" & field & "/SQLTYPE=1",
                                                              "myField" & field & "/SQLCONNECTION=" & mCrypt.QuickEncrypt(Conn), "myField" & field & "/SQLQUERY=" & query}
       h.Config("Sql", {"COMPANY:0:0", "SENDER:0:0", "SUBJECT:3:3"},
-               sql("COMPANY", "SELECT company FROM customers WHERE email = {@EmailAddress} AND domain = {@EmailDomain}").Concat(
+               sql("COMPANY", "SELECT company FROM customers WHERE email = {@EmailAddress} AND domain = '{@EmailDomain}'").Concat(
                sql("SENDER", "SELECT contact FROM customers WHERE company = {COMPANY} ORDER BY id DESC")).Concat(
                sql("SUBJECT", "SELECT note FROM customers WHERE company = {COMPANY} AND note IS NOT NULL")).Concat({"myFieldSUBJECT/SQLONENTER=TRUE"}).ToArray())
       h.Start()
