@@ -391,9 +391,9 @@ Partial Public Class fMain
         mySettings.SaveSetting("CHECKDOUBLE", _CheckDouble.Checked.ToString, "General")
         mySettings.SaveSetting("STOREONSEND", _StoreOnSend.Checked.ToString, "General")
         mySettings.SaveSetting("PREVENTSELECTION", _PreventSelectElements.Checked.ToString, "General")
-        ' Key names are stored exactly as spelled here, e.g. LANGAUGE and SEPERATEFILES.
+        ' Key names are stored exactly as spelled here, e.g. SEPERATEFILES.
         ' Respelling one writes a different key.
-        mySettings.SaveSetting("LANGAUGE", isoLang.ToString, "General")
+        mySettings.SaveSetting("LANGUAGE", isoLang.ToString, "General")
         mySettings.SaveSetting("OKCLOSEONLY", _OkCloseOnly.Checked.ToString, "General")
         mySettings.SaveSetting("CHECKFORUPDATE", AutomatischNachUpdatesSuchenToolStripMenuItem.Checked.ToString, "General")
         mySettings.SaveSetting("USEWEBCLIENT", _useWC.Checked.ToString, "General")

@@ -154,6 +154,8 @@ Partial Public Class fMain
                     _myField._dwFieldType = CInt(oSetting.GetSetting("DWTYPE", "myField" & sField))
                 Catch ex As Exception
                 End Try
+                _myField._RegEx = oSetting.GetSetting("REGEX", "myField" & sField)
+                _myField._RegExError = oSetting.GetSetting("REGEXERROR", "myField" & sField)
 
                 ' The list shows labels in the same order in which the fields are added to
                 ' myFields.

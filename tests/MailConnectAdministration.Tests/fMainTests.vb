@@ -250,6 +250,9 @@ Public Class fMainTests
                     f._fDWField.SelectedItem = "Subject"
                     f._fMailPropTextRec.SelectedIndex = 3
                     f._btnFieldAdd.PerformClick()
+                    f._fDWField.SelectedItem = "Customer No."
+                    f._fLabel.Text = "Customer"
+                    f._btnFieldAdd.PerformClick()
                     f._useWC.Checked = True
                     Assert.NotEqual("", errorAfterSave(f._useWC))
                     f._useWC.Checked = False
@@ -271,8 +274,10 @@ Public Class fMainTests
                     Assert.Equal(mCrypt.QuickEncrypt("demo"), saved("General/PASSWORD"))
                     Assert.NotEqual("demo", saved("General/PASSWORD"))
                     Assert.Equal(MailFC, saved("General/FILECABINET"))
-                    Assert.Equal("Subject", saved("General/FIELDS"))
+                    Assert.Equal("Subject;Customer", saved("General/FIELDS"))
                     Assert.Equal("3", saved("myFieldSubject/MAILPROPREC"))
+                    ' The key that the add-in's LoadConfigs reads.
+                    Assert.Equal("1", saved("General/LANGUAGE"))
                     Assert.Equal("\\Mailbox\Inbox", saved("MonitoredFolders/FOLDER1"))
 
                     Gui.Answer(Gui.ChooseFile(f.SaveFileDialog, second), "OK")
@@ -294,7 +299,7 @@ Public Class fMainTests
                     Assert.Equal("Filed", f._DWSTMPNAME.Text)
                     Assert.Equal(2, f._MailFormat.SelectedIndex)
                     Assert.True(f._StoreMail.Checked)
-                    Assert.Equal({"Subject"}, Gui.Items(f._lvFields))
+                    Assert.Equal({"Subject", "Customer"}, Gui.Items(f._lvFields))
                     Assert.Equal({"\\Mailbox\Inbox"}, Gui.Items(f._lvMonitoredFolders))
 
                     ' Unsaved changes: closing asks first, and Cancel keeps the window open.
@@ -302,6 +307,13 @@ Public Class fMainTests
                     f.Close()
                     Assert.Equal("Do you want to save your settings?", Gui.Seen.Last())
                     Assert.True(f.Visible)
+
+                    ' Saved again, the opened file keeps the field's mask.
+                    Gui.Answer("OK")
+                    f._btnSave.PerformClick()
+                    saved = XDocument.Load(first).Descendants("setting").ToDictionary(Function(x) x.Parent.Name.LocalName & "/" & x.@name, Function(x) x.@value)
+                    Assert.Equal("^[0-9]{1,6}$", saved("myFieldCustomer/REGEX"))
+                    Assert.Equal("Enter up to six digits.", saved("myFieldCustomer/REGEXERROR"))
                 End Sub)
     End Sub
 
