@@ -1,9 +1,10 @@
 ' Stand-in for Winnovative.WnvHtmlConvert, the converter that renders an HTML file as a PDF file.
+' It writes no PDF/A: PdfStandardSubset is ignored, so MAILFORMAT 2 (PDF/A) comes out as a plain PDF.
 ' It hands the work to HtmlRenderer.PdfSharp and PDFsharp. It applies the page size, orientation
-' and margins; every other option is taken and kept only: the PDF is a plain one (no PDF/A), links
-' are always live, headings make no bookmarks, and no script or ActiveX control ever runs. The
-' licence key is taken as it is. Under Mono, GDI cannot hand PDFsharp the bytes of a font, so the
-' fonts are read from the font files of this machine (see FontFiles).
+' and margins; every other option is taken and kept only: links are always live, headings make no
+' bookmarks, and no script or ActiveX control ever runs. The licence key is taken as it is. Under
+' Mono, GDI cannot hand PDFsharp the bytes of a font, so the fonts are read from the font files of
+' this machine (see FontFiles).
 
 Public Enum PdfPageSize
     A4
