@@ -23,6 +23,7 @@ Partial Public Class AddinModule
         mMail.wasStored = False
         mMail.wasEmailStored = False
         mMail.storedDocID = ""
+        mMail.storedDocIDMSG = ""
         mMail.wasAttachment.Clear()
         mMail._FilesToSave.Clear()
         Dim DoubleProcessed As Boolean = False
@@ -283,7 +284,7 @@ Partial Public Class AddinModule
                         End If
                     End If
                     cLogger.log("Process: ShowForm Create")
-                    Dim myForm As fMail = New fMail(xMail, stripAttach, mMail.isoLang)
+                    Dim myForm As fMail = New fMail(xMail, stripAttach, mMail.isoLang, Me)
                     cLogger.log("Process: ShowForm Done")
 
                     ' The form is not shown here; its DialogResult is read right after

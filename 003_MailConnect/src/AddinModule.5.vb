@@ -16,7 +16,7 @@ Partial Public Class AddinModule
     ''' fields and stores everything through StoreGAPI. Returns False when nothing was exported,
     ''' storing failed or any step threw.
     ''' </summary>
-    Private Function SaveMail(ByVal xomail As Object) As Boolean
+    Friend Function SaveMail(ByVal xomail As Object) As Boolean
 
         cLogger.log("SaveEmail - start")
 
@@ -144,8 +144,8 @@ Partial Public Class AddinModule
                             End If
 
                             ' And binds tighter than Or, so this reads (pattern enabled And
-                            ' pattern not empty) Or minimum size set. A minimum size alone is
-                            ' enough to send attachments through the pattern check below.
+                            ' pattern not empty) Or minimum size set. The pattern below applies
+                            ' only when it is enabled and not empty.
                             If mMail._currentConfig._UseAttachmentSearchPattern And mMail._currentConfig._AttachmentSearchPattern <> "" Or mMail._currentConfig._minAttachSize > 0 Then
                                 Dim toSmall As Boolean = False
                                 ' _minAttachSize counts thousands of bytes. A value of 5 skips
@@ -154,7 +154,7 @@ Partial Public Class AddinModule
                                     toSmall = True
                                 End If
                                 If Not toSmall Then
-                                    If cStringCompare.myCompare(searchstring, mMail._currentConfig._AttachmentSearchPattern) Then
+                                    If Not (mMail._currentConfig._UseAttachmentSearchPattern And mMail._currentConfig._AttachmentSearchPattern <> "") OrElse cStringCompare.myCompare(searchstring, mMail._currentConfig._AttachmentSearchPattern) Then
                                         cLogger.log("Saving " & filename1)
                                         xomail.Attachments(attachcounter).SaveAsFile(filename1)
                                         mMail._FilesToSave.Add(filename1)

@@ -12,7 +12,7 @@ Partial Public Class AddinModule
     ''' False only when an exception escapes. The StoreGAPI outcome is kept in j and is not part of
     ''' the return value.
     ''' </summary>
-    Private Function SaveMailSingle(ByVal xomail As Object) As Boolean
+    Friend Function SaveMailSingle(ByVal xomail As Object) As Boolean
         Dim i As Integer = 0
 
         Dim j As Boolean = False
@@ -134,7 +134,7 @@ Partial Public Class AddinModule
                             End If
                             If myAttachSizeOK = False Then
 
-                                If myCompare(xomail.Attachments(myIndex).DisplayName, _currentConfig._AttachmentSearchPattern) Then
+                                If Not (_currentConfig._UseAttachmentSearchPattern And _currentConfig._AttachmentSearchPattern <> "") OrElse myCompare(xomail.Attachments(myIndex).DisplayName, _currentConfig._AttachmentSearchPattern) Then
                                     xomail.Attachments(myIndex).SaveAsFile(aName)
                                     _FilesToSave.Add(aName)
                                     myAttachMentOK.Add(xomail.Attachments(myIndex).FileName)

@@ -8,15 +8,17 @@
 Public Class fMail
 
    Private myMail As Object
+   Private myAddin As AddinModule
    Private bLang As Byte
    Private myBoxes As New List(Of ComboBox)
    Private sEnterText As String = ""
 
-   Public Sub New(ByVal xMail As Object, ByVal robotStore As Boolean, ByVal isoLang As Byte)
+   Public Sub New(ByVal xMail As Object, ByVal robotStore As Boolean, ByVal isoLang As Byte, ByVal addin As AddinModule)
       ' This call is required by the designer.
       InitializeComponent()
 
       myMail = xMail
+      myAddin = addin
       bLang = isoLang
       If isoLang = 1 Then
          _btnStore.Text = "Store"
@@ -157,10 +159,10 @@ Public Class fMail
       Dim f As myDocuWare.DocuWareField = cbx.Tag
       Dim iType As Integer = Val(f._SQLType)
       Dim values As New ArrayList
-      ' The admin program's test pastes the values into the text, so a query may quote them:
-      ' '{FIELD}' becomes a parameter as {FIELD} does.
-      Dim sQuery As String = System.Text.RegularExpressions.Regex.Replace(f._SQLQuery, "'(\{[^{}]+\}|%USERNAME%)'|\{[^{}]+\}|%USERNAME%",
-         Function(m As System.Text.RegularExpressions.Match) If(SqlParam(If(m.Groups(1).Success, m.Groups(1).Value, m.Value), values, iType < 2), m.Value))
+      ' The admin program's test pastes the values into the text, so a query may quote them: a
+      ' quoted literal that holds placeholders, such as '%@{@EmailDomain}', becomes one parameter.
+      Dim sQuery As String = System.Text.RegularExpressions.Regex.Replace(f._SQLQuery, "'(?:[^']|'')*'|\{[^{}]+\}|%USERNAME%",
+         Function(m As System.Text.RegularExpressions.Match) SqlParam(m.Value, values, iType < 2))
 
       Dim res As ArrayList
       Select Case iType
@@ -176,10 +178,29 @@ Public Class fMail
    End Sub
 
    ''' <summary>
-   ''' Adds the placeholder's value to values and returns its marker, @pN for SQL Server and MySQL,
-   ''' ? for ODBC and OLE DB; Nothing for an unknown placeholder, which stays as written.
+   ''' Fills the values into a placeholder or a quoted literal, adds the text to values and returns
+   ''' its marker, @pN for SQL Server and MySQL, ? for ODBC and OLE DB. Text without a known
+   ''' placeholder stays as written.
    ''' </summary>
-   Private Function SqlParam(ByVal sName As String, ByVal values As ArrayList, ByVal bNamed As Boolean) As String
+   Private Function SqlParam(ByVal sText As String, ByVal values As ArrayList, ByVal bNamed As Boolean) As String
+      Dim bFilled As Boolean = False
+      Dim sValue As String = sText
+      If sText.StartsWith("'") Then sValue = Replace(Mid(sText, 2, sText.Length - 2), "''", "'")
+      sValue = System.Text.RegularExpressions.Regex.Replace(sValue, "\{[^{}]+\}|%USERNAME%",
+         Function(m As System.Text.RegularExpressions.Match)
+            Dim s As String = PlaceholderValue(m.Value)
+            If s Is Nothing Then Return m.Value
+            bFilled = True
+            Return s
+         End Function)
+      If Not bFilled Then Return sText
+      values.Add(sValue)
+      If bNamed Then Return "@p" & (values.Count - 1)
+      Return "?"
+   End Function
+
+   ''' <summary>The value of a placeholder; Nothing for an unknown one.</summary>
+   Private Function PlaceholderValue(ByVal sName As String) As String
       Dim sValue As String = Nothing
       Select Case sName.ToUpper
          Case "%USERNAME%" : sValue = My.User.Name
@@ -195,10 +216,7 @@ Public Class fMail
                End If
             Next
       End Select
-      If sValue Is Nothing Then Return Nothing
-      values.Add(sValue)
-      If bNamed Then Return "@p" & (values.Count - 1)
-      Return "?"
+      Return sValue
    End Function
 
    ''' <summary>
@@ -276,103 +294,15 @@ Public Class fMail
          If bUpper Then cbx.Text = cbx.Text.ToUpper
          f._FieldValue = cbx.Text
       Next
-      Return StoreFiles()
-   End Function
-
-   ''' <summary>
-   ''' Exports the mail in its configured format and the attachments that pass the filter and the
-   ''' minimum size, and stores them as one document, or each as its own with SEPERATEFILES. Sets
-   ''' wasStored, wasEmailStored, wasAttachment and keeps storedDocIDMSG of the mail's document.
-   ''' </summary>
-   Private Function StoreFiles() As Boolean
-      Dim sPath As String = IO.Path.GetTempPath & "MailConnect\"
-      Dim sFiles As New List(Of String)
-      Dim sAttach As New Dictionary(Of String, String)
-      Try
-         Try
-            IO.Directory.Delete(sPath, True)
-         Catch ex As Exception
-         End Try
-         IO.Directory.CreateDirectory(sPath)
-
-         ' The mail is exported first, so an attachment of the same name is the one renamed.
-         Dim sMail As String = ""
-         If _currentConfig._SaveMail Then sMail = ExportMail(sPath)
-         If _currentConfig._SaveAttachments Then
-            For i As Integer = 1 To myMail.Attachments.Count
-               Dim att As Object = myMail.Attachments(i)
-               Dim sDisplay As String = att.DisplayName
-               If sDisplay = "" Then sDisplay = att.FileName
-               If att.Size < _currentConfig._minAttachSize * 1000 Then Continue For
-               If _currentConfig._UseAttachmentSearchPattern AndAlso _currentConfig._AttachmentSearchPattern <> "" AndAlso Not cStringCompare.myCompare(sDisplay, _currentConfig._AttachmentSearchPattern) Then Continue For
-               Dim sName As String = IO.Path.GetFileName(CStr(att.FileName))
-               Dim sFile As String = sPath & sName
-               Dim n As Integer = 1
-               While IO.File.Exists(sFile)
-                  sFile = sPath & n & "_" & sName
-                  n += 1
-               End While
-               att.SaveAsFile(sFile)
-               sFiles.Add(sFile)
-               sAttach(sFile) = att.FileName
-            Next
-         End If
-         If sMail <> "" Then sFiles.Insert(If(_currentConfig._MailAtEnd, sFiles.Count, 0), sMail)
-         If sFiles.Count = 0 Then Return wasStored
-
-         Dim sParts As New List(Of String())
-         If _currentConfig._storeSeperate Then
-            For Each s As String In sFiles
-               sParts.Add(New String() {s})
-            Next
-         Else
-            sParts.Add(sFiles.ToArray)
-         End If
-         Dim bOK As Boolean = True
-         Dim sDocMSG As String = ""
-         For Each sPart As String() In sParts
-            If Not myDocuWare.StoreGAPI(sPart, _currentConfig.myFields, Array.IndexOf(sPart, sMail) >= 0) Then
-               bOK = False
-               Continue For
-            End If
-            wasStored = True
-            For Each s As String In sPart
-               If s = sMail Then
-                  wasEmailStored = True
-                  sDocMSG = storedDocIDMSG
-               Else
-                  wasAttachment.Add(sAttach(s))
-               End If
-            Next
-         Next
-         ' Each store clears storedDocIDMSG, so the mail's document ID is put back.
-         If sDocMSG <> "" Then storedDocIDMSG = sDocMSG
-         Return bOK
-      Catch ex As Exception
-         If _dL Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
-         If Not SuperSilent Then TopMostMsgBox.Show("Save Email Error - " & ex.Message)
-         Return False
-      End Try
-   End Function
-
-   ''' <summary>
-   ''' Writes the mail into sPath as MAILFORMAT asks (0 MSG, 1 PDF, 2 PDF/A, 3 PDF with the MSG
-   ''' embedded) and returns the file to store.
-   ''' </summary>
-   Private Function ExportMail(ByVal sPath As String) As String
-      Dim iFormat As Integer = _currentConfig._MailFormat
-      If iFormat = 0 Or iFormat = 3 Then myMail.SaveAs(sPath & "email.msg", Microsoft.Office.Interop.Outlook.OlSaveAsType.olMSG)
-      If iFormat = 0 Then Return sPath & "email.msg"
-      If myMail.BodyFormat <> Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML Then
-         myMail.BodyFormat = Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML
-         myMail.HTMLBody = Replace(myMail.Body, vbNewLine, "<br>")
-         myMail.Save()
+      ' Stored as the automatic store does: each part as its own document with SEPERATEFILES.
+      Dim bOK As Boolean
+      If _currentConfig._storeSeperate Then
+         bOK = myAddin.SaveMailSingle(myMail)
+      Else
+         bOK = myAddin.SaveMail(myMail)
       End If
-      Dim sHtml As String = sPath & GetUniqueName() & "email.html"
-      myMail.SaveAs(sHtml, Microsoft.Office.Interop.Outlook.OlSaveAsType.olHTML)
-      Dim PDF As New cPDF
-      PDF.ConvertPDF(sHtml, iFormat = 2, iFormat = 3)
-      Return sPath & "email.pdf"
+      If bOK Then wasStored = True
+      Return bOK
    End Function
 
    Private Sub _btnOK_Click(sender As Object, e As EventArgs) Handles _btnOK.Click

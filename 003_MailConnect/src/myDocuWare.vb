@@ -181,8 +181,6 @@ Module myDocuWare
         cLogger.log("Store initiated")
         Connect()
         Dim myCult = mMail.myCult
-        storedDocID = ""
-        storedDocIDMSG = ""
 
         If bOrgFailed Then
             If isoLang = 1 Then
@@ -217,7 +215,7 @@ Module myDocuWare
                             IO.File.Copy(sfile & ".tmp", sfile, True)
                             IO.File.Delete(sfile & ".tmp")
                         ElseIf sfile.ToUpper.EndsWith("PDF") And _currentConfig._convertG4Pdf Then
-                            n_FilesToSave = ConvertPDFtoTIFF(sfile)
+                            n_FilesToSave.AddRange(ConvertPDFtoTIFF(sfile))
                         End If
                     Next
                 End If
@@ -228,8 +226,8 @@ Module myDocuWare
                             IO.File.Copy(s_file, replacePlus, True)
                             IO.File.Delete(s_file)
                         End If
+                        n_FilesToSave.Add(replacePlus)
                     End If
-                    n_FilesToSave.Add(replacePlus)
                 Next
 
                 If n_FilesToSave.Count > 0 Then
@@ -404,7 +402,7 @@ Module myDocuWare
                             udoc = fcToBeUsed.EasyUploadDocument(flz.ToArray(), doc)
                         End If
                     End If
-                    storedDocID = udoc.Id
+                    If containsMsg Or storedDocIDMSG = "" Then storedDocID = udoc.Id
                     cLogger.log($"Stored with DOCID: {udoc.Id.ToString()}")
                     If _currentConfig._stampName <> "" Then
 

@@ -99,24 +99,53 @@ Public Class AddinTests
     <Fact>
     Public Sub StoreWritesThePdfFormatsAndSeparateDocuments()
         Dim host As New Host()
-        host.Config("Embedded", Fields, "MAILFORMAT=3", "SEPERATEFILES=TRUE", "MINATTACHSIZE=1", "ATTACHMENTFILTER=*")
-        host.Config("Pdf", Fields, "MAILFORMAT=1", "STOREATTACHMENT=FALSE")
+        ' A minimum size without a filter, as the administration writes it.
+        host.Config("Embedded", {"SUBJECT:3:3"}, "MAILFORMAT=3", "SEPERATEFILES=TRUE", "MINATTACHSIZE=1", "MARKMAIL=[{DWDOCID}]")
+        host.Config("Pdf", Fields, "MAILFORMAT=1", "MINATTACHSIZE=1")
         host.Start()
         Dim order = host.Mail("Order", "Please see the attachment.", "big.pdf:1500", "small.txt:10")
 
         host.Store("Embedded", order)
+        ' The mail's document, stored before its attachment's.
+        Assert.Equal("[1] Order", order.Subject)
+        Assert.Contains("DocID 1 - ", order.Body)
+        Assert.Equal(Host.Cabinet & "||1||", order.BillingInformation)
         host.Store("Pdf", order)
 
         Dim docs = host.Documents()
         Assert.Equal({"email.pdf"}, Host.Files(docs(0)))
         Assert.Equal({"big.pdf"}, Host.Files(docs(1)))
-        Assert.Equal({"email.pdf"}, Host.Files(docs(2)))
+        Assert.Equal({"email.pdf", "big.pdf"}, Host.Files(docs(2)))
         Dim embedded = New IO.StreamReader(docs(0).Sections(0).GetStreamFromFileDownloadRelation()).ReadToEnd()
         Dim plain = New IO.StreamReader(docs(2).Sections(0).GetStreamFromFileDownloadRelation()).ReadToEnd()
         Assert.StartsWith("%PDF", embedded)
         Assert.Contains("/EmbeddedFile", embedded)
         Assert.StartsWith("%PDF", plain)
         Assert.DoesNotContain("/EmbeddedFile", plain)
+    End Sub
+
+    <Fact>
+    Public Sub StoreTurnsEachPdfAttachmentIntoTiffPages()
+        Dim host As New Host()
+        host.Config("Tiff", Fields, "MAILFORMAT=0", "CONVERTPDF=TRUE")
+        host.Start()
+        Dim pdfs As New List(Of String)
+        For Each pdf In {"a.pdf:2", "b.pdf:1"}
+            Using document As New PdfSharp.Pdf.PdfDocument()
+                For i = 1 To CInt(pdf.Split(":"c)(1))
+                    document.AddPage()
+                Next
+                pdfs.Add(IO.Path.Combine(host.Folder, pdf.Split(":"c)(0)))
+                document.Save(pdfs.Last())
+            End Using
+        Next
+
+        host.Store("Tiff", host.Mail("Scans", "Two scans.", pdfs.ToArray()))
+
+        Dim doc = host.Documents().Single()
+        Assert.Equal({"a_0.tif", "a_1.tif", "b_0.tif", "email.msg"}, Host.Files(doc))
+        Dim tiff = New IO.BinaryReader(doc.Sections(0).GetStreamFromFileDownloadRelation()).ReadBytes(4)
+        Assert.Equal({73, 73, 42, 0}, tiff.Select(Function(x) CInt(x)))
     End Sub
 
     <Fact>

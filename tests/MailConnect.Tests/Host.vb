@@ -65,7 +65,7 @@ Public Class Host
         Next
     End Sub
 
-    ''' <summary>A mail from an .eml file in the Inbox; an attachment is given as name:size.</summary>
+    ''' <summary>A mail from an .eml file in the Inbox; an attachment is given as name:size, or as a file.</summary>
     Public Function Mail(subject As String, body As String, ParamArray attachments As String()) As Outlook.MailItem
         Dim message As New MimeKit.MimeMessage()
         message.From.Add(New MimeKit.MailboxAddress("Anna Buyer", "anna@customer.example"))
@@ -73,6 +73,7 @@ Public Class Host
         message.Subject = subject
         Dim builder As New MimeKit.BodyBuilder With {.TextBody = body}
         For Each a In attachments
+            If IO.File.Exists(a) Then builder.Attachments.Add(a) : Continue For
             builder.Attachments.Add(a.Split(":"c)(0), New Byte(CInt(a.Split(":"c)(1)) - 1) {})
         Next
         message.Body = builder.ToMessageBody()

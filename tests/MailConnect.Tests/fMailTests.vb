@@ -109,7 +109,7 @@ Public Class fMailTests
       Dim sql = Function(field As String, query As String) {"myField" & field & "/STORAGEMASK=TRUE", "myField" & field & "/SQLTYPE=1",
                                                              "myField" & field & "/SQLCONNECTION=" & mCrypt.QuickEncrypt(Conn), "myField" & field & "/SQLQUERY=" & query}
       h.Config("Sql", {"COMPANY:0:0", "SENDER:0:0", "SUBJECT:3:3"},
-               sql("COMPANY", "SELECT company FROM customers WHERE email = {@EmailAddress} AND domain = '{@EmailDomain}'").Concat(
+               sql("COMPANY", "SELECT company FROM customers WHERE email = {@EmailAddress} AND email LIKE '%@{@EmailDomain}'").Concat(
                sql("SENDER", "SELECT contact FROM customers WHERE company = {COMPANY} ORDER BY id DESC")).Concat(
                sql("SUBJECT", "SELECT note FROM customers WHERE company = {COMPANY} AND note IS NOT NULL")).Concat({"myFieldSUBJECT/SQLONENTER=TRUE"}).ToArray())
       h.Start()
@@ -209,7 +209,7 @@ Public Class fMailTests
    <Fact>
    Public Sub OkStoresMailAndAttachmentsForTheFinishingSteps()
       Dim h As New Host()
-      h.Config("Separate", {"SUBJECT:3:3", "MAIL_MD5:50:50"}, "MAILFORMAT=1", "SEPERATEFILES=TRUE", "USEFILTER=TRUE", "ATTACHMENTFILTER=*.pdf",
+      h.Config("Separate", {"SUBJECT:3:3", "MAIL_MD5:50:50", "COMPANY:93:93"}, "MAILFORMAT=1", "SEPERATEFILES=TRUE", "USEFILTER=TRUE", "ATTACHMENTFILTER=*.pdf",
                "STRIPMAIL=TRUE", "MARKMAIL=[{SUBJECT} {DWDOCID}]", "myFieldSUBJECT/STORAGEMASK=TRUE")
       h.Start()
       Dim m = h.Mail("Order", "Hi", "a.pdf:1500", "notes.txt:10")
@@ -224,6 +224,7 @@ Public Class fMailTests
       Assert.Equal({"email.pdf"}, Host.Files(docs(0)))
       Assert.Equal({"a.pdf"}, Host.Files(docs(1)))
       Assert.Equal("Order 7", Host.Value(docs(1), "SUBJECT"))
+      Assert.Equal("a.pdf", Host.Value(docs(1), "COMPANY"))
       Assert.Equal("[Order 7 1] Order", m.Subject)
       Assert.Equal({"notes.txt"}, m.Attachments.Cast(Of Microsoft.Office.Interop.Outlook.Attachment)().Select(Function(a) a.FileName))
       Assert.Equal(Host.Cabinet & "||MD5:" & CStr(Host.Value(docs(0), "MAIL_MD5")) & "||MAIL_MD5", m.BillingInformation)
