@@ -24,8 +24,6 @@ Public Class Host
     Public Sub New(Optional language As String = "1", Optional outlookVersion As String = "16.0.0.0")
         Directory.CreateDirectory(Folder)
         Environment.SetEnvironmentVariable("DW_ARCHIVE_DATA", Path.Combine(Folder, "archive"))
-        ' The test runner shadow-copies the assemblies, not the sample archive beside them.
-        Environment.SetEnvironmentVariable("DW_ARCHIVES", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "archives"))
         Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\MailConnect", False)
         Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\MailConnect3", False)
         Using key = Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect")

@@ -270,7 +270,8 @@ Public Class fMainTests
                     Gui.Answer("OK")
                     f._btnSave.PerformClick()
                     Assert.Equal("The settings were saved successfully", Gui.Seen.Last())
-                    Dim saved = XDocument.Load(first).Descendants("setting").ToDictionary(Function(x) x.Parent.Name.LocalName & "/" & x.@name, Function(x) x.@value)
+                    Dim readSaved = Function() XDocument.Load(first).Descendants("setting").ToDictionary(Function(x) x.Parent.Name.LocalName & "/" & x.@name, Function(x) x.@value)
+                    Dim saved = readSaved()
                     Assert.Equal(mCrypt.QuickEncrypt("demo"), saved("General/PASSWORD"))
                     Assert.NotEqual("demo", saved("General/PASSWORD"))
                     Assert.Equal(MailFC, saved("General/FILECABINET"))
@@ -311,7 +312,7 @@ Public Class fMainTests
                     ' Saved again, the opened file keeps the field's mask.
                     Gui.Answer("OK")
                     f._btnSave.PerformClick()
-                    saved = XDocument.Load(first).Descendants("setting").ToDictionary(Function(x) x.Parent.Name.LocalName & "/" & x.@name, Function(x) x.@value)
+                    saved = readSaved()
                     Assert.Equal("^[0-9]{1,6}$", saved("myFieldCustomer/REGEX"))
                     Assert.Equal("Enter up to six digits.", saved("myFieldCustomer/REGEXERROR"))
                 End Sub)
