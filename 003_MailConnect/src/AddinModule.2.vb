@@ -152,16 +152,18 @@ Partial Public Class AddinModule
 
             Application.EnableVisualStyles()
 
-            Application.UseWaitCursor = True
-            Dim ov As String = Me.OutlookApp.Version.ToString
-
-            If Me.HostMajorVersion >= 14 Then
-                Call mMail.SetCurrentConfig(Me.AdxRibbonDropDown1.Items(Me.AdxRibbonDropDown1.SelectedItemIndex).AsRibbonItem.Caption)
-            Else
-                Call mMail.SetCurrentConfig(Me.AdxCommandBarDropDownList1.Text)
-            End If
+            ' The Finally below restores the cursor and the security lock, also when the
+            ' configuration cannot be read from the drop-down.
             Dim dlg As New fProgress
             Try
+                Application.UseWaitCursor = True
+                Dim ov As String = Me.OutlookApp.Version.ToString
+
+                If Me.HostMajorVersion >= 14 Then
+                    Call mMail.SetCurrentConfig(Me.AdxRibbonDropDown1.Items(Me.AdxRibbonDropDown1.SelectedItemIndex).AsRibbonItem.Caption)
+                Else
+                    Call mMail.SetCurrentConfig(Me.AdxCommandBarDropDownList1.Text)
+                End If
                 explo = Me.OutlookApp.ActiveExplorer
                 If explo IsNot Nothing Then
                     Try
@@ -194,6 +196,7 @@ Partial Public Class AddinModule
                                         dlg.ProgressBar1.Value += 1
                                     Catch
                                     End Try
+                                    If item IsNot Nothing Then Marshal.ReleaseComObject(item)
                                     item = objSel(i)
                                     ' A False result from ProcessMail leaves the remaining
                                     ' selected mails unfiled.

@@ -1099,9 +1099,10 @@ FinishMail:
             Return False
 
         Finally
-            ' The Finally block runs on every exit, including returns and jumps. It empties the
-            ' temporary MailConnect folder, closes the preview with save, and disposes the
-            ' DocuWare connection.
+            ' The Finally block runs on every exit, including returns and jumps. It resets the
+            ' wait cursor, empties the temporary MailConnect folder, closes the preview with save,
+            ' and disposes the DocuWare connection.
+            Application.UseWaitCursor = False
             Dim sFilePath As String = Path.Combine(Path.GetTempPath & "\MailConnect\")
             Try
                 CleanFolder(sFilePath)

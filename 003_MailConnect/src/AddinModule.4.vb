@@ -37,7 +37,10 @@ Partial Public Class AddinModule
                 mMail._MailCompany = cItem.CompanyName 'Address company
                 mMail._MailName = cItem.FullName 'Address name
             Else
-                cItem = cMAPIFolder.Items.Restrict("[Email1Address] = '%" & Mid(sEmail, InStr(sEmail, "@")) & "' Or [Email2Address] = '%" & Mid(sEmail, InStr(sEmail, "@")) & "' Or [Email3Address] = '%" & Mid(sEmail, InStr(sEmail, "@")) & "'").GetFirst
+                ' Only a DASL filter takes the wildcard; its properties are Email1Address to
+                ' Email3Address.
+                Const sDASL As String = """http://schemas.microsoft.com/mapi/id/{00062004-0000-0000-C000-000000000046}/80"
+                cItem = cMAPIFolder.Items.Restrict("@SQL=" & sDASL & "83001f"" LIKE '%" & Mid(sEmail, InStr(sEmail, "@")) & "' OR " & sDASL & "93001f"" LIKE '%" & Mid(sEmail, InStr(sEmail, "@")) & "' OR " & sDASL & "a3001f"" LIKE '%" & Mid(sEmail, InStr(sEmail, "@")) & "'").GetFirst
                 If Not cItem Is Nothing Then
                     mMail._MailCompany = cItem.CompanyName 'Address company
                     ' A domain match only gives the company, so the name is cleared rather than
@@ -131,7 +134,7 @@ Partial Public Class AddinModule
 
         Dim result As New StringBuilder(iSize)
         For Each b As Byte In data
-            result.Append(Chars(b Mod (Chars.Length - 1)))
+            result.Append(Chars(b Mod Chars.Length))
         Next
 
         Return result.ToString()

@@ -65,7 +65,7 @@ Partial Public Class AddinModule
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbNewLine, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbNewLine, "<br>")
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
@@ -77,7 +77,7 @@ Partial Public Class AddinModule
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbNewLine, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbNewLine, "<br>")
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
@@ -94,7 +94,7 @@ Partial Public Class AddinModule
                             ' In outlook MSG dokumente sind die Url verlinkungen gelöscht
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbNewLine, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbNewLine, "<br>")
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
@@ -194,7 +194,7 @@ Partial Public Class AddinModule
                                 If mailField._ValueMailProp > 90 And mailField._ValueMailProp < 99 Then
                                     If mailField._ValueMailProp = 91 Then
                                         mailField._FieldValue = ""
-                                        mailField._FieldValue = Mid(myattname, attachcounter, InStrRev(myattname, ".") - 1)
+                                        mailField._FieldValue = Mid(myattname, 1, If(InStrRev(myattname, ".") > 0, InStrRev(myattname, ".") - 1, Len(myattname)))
                                     ElseIf mailField._ValueMailProp = 92 Then
                                         mailField._FieldValue = ""
                                         ' Takes the text after the last dot, so "report.pdf" gives
@@ -233,7 +233,7 @@ Partial Public Class AddinModule
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbNewLine, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbNewLine, "<br>")
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
@@ -245,7 +245,7 @@ Partial Public Class AddinModule
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbNewLine, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbNewLine, "<br>")
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
@@ -260,7 +260,7 @@ Partial Public Class AddinModule
                             ' In outlook MSG dokumente sind die Url verlinkungen gelöscht
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbNewLine, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbNewLine, "<br>")
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML

@@ -57,7 +57,7 @@ Partial Public Class AddinModule
                             ' the HTML export.
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbCrLf, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbCrLf, "<br>")
                                 xomail.Save()
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
@@ -68,7 +68,7 @@ Partial Public Class AddinModule
                         Case 2
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbCrLf, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbCrLf, "<br>")
                                 xomail.Save()
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
@@ -81,7 +81,7 @@ Partial Public Class AddinModule
                             xomail.SaveAs(myTempDir & "email.msg", olSave)
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbCrLf, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbCrLf, "<br>")
                                 xomail.Save()
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
@@ -213,6 +213,8 @@ Partial Public Class AddinModule
             End If
             If _currentConfig._MailAtEnd Then
                 If _currentConfig._SaveMail = True Then
+                    ' The mail goes out as its own document, without the last attachment's file.
+                    _FilesToSave.Clear()
                     'hier auf Format einstellen
                     myUniqueName = GetUniqueName()
 
@@ -224,7 +226,7 @@ Partial Public Class AddinModule
                         Case 1
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbCrLf, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbCrLf, "<br>")
                                 xomail.Save()
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
@@ -235,7 +237,7 @@ Partial Public Class AddinModule
                         Case 2
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbCrLf, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbCrLf, "<br>")
                                 xomail.Save()
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
@@ -248,7 +250,7 @@ Partial Public Class AddinModule
                             xomail.SaveAs(myTempDir & "email.msg", olSave)
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                                xomail.HTMLBody = Replace(xomail.Body, vbCrLf, "<br>")
+                                xomail.HTMLBody = Replace(Net.WebUtility.HtmlEncode(xomail.Body), vbCrLf, "<br>")
                                 xomail.Save()
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML

@@ -323,7 +323,7 @@ Partial Public Class AddinModule
                         Next
 
                         configSelect.cbxConfig.SelectedIndex = 0
-                        If configSelect.ShowDialog() = DialogResult.Cancel Then Exit Sub
+                        If configSelect.ShowDialog() = DialogResult.Cancel Then configSelect.Dispose() : Exit Sub
                         If OutlookApp.Version.StartsWith("14") Or OutlookApp.Version.StartsWith("15") Or OutlookApp.Version.StartsWith("16") Then
                             For i2 As Integer = 0 To AdxRibbonDropDown1.Items.Count - 1
                                 If AdxRibbonDropDown1.Items(i2).AsRibbonItem.Caption = configSelect.cbxConfig.Text Then
@@ -381,6 +381,7 @@ Partial Public Class AddinModule
                                 Next
                             End If
                         Else
+                            fakeform.Dispose()
                             Exit Sub
                         End If
                         fakeform.Dispose()
@@ -434,7 +435,9 @@ Partial Public Class AddinModule
     Private Sub AddinModule_AddinStartupComplete(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.AddinStartupComplete
         Try
             ' The Outlook version is stored under the current user's key. A failure is ignored.
-            My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("OutlookVersion", OutlookApp.Version, RegistryValueKind.String)
+            Using rKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect")
+                rKey.SetValue("OutlookVersion", OutlookApp.Version, RegistryValueKind.String)
+            End Using
         Catch ex As System.Exception
 
         End Try

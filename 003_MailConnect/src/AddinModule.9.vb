@@ -104,7 +104,7 @@ Partial Public Class AddinModule
                         DoItemSend(Me, xItem)
 
                     Catch ex As Exception
-
+                        If _dL Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
                     End Try
 
                 Else
@@ -196,7 +196,7 @@ Partial Public Class AddinModule
                 oSearch = OutlookApp.AdvancedSearch(xBoxAddress, strFilter, True, "myMailConnectSearch")
 
             Catch ex As Exception
-
+                If _dL Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
             Finally
                 Marshal.ReleaseComObject(outlookNamespace)
 
@@ -224,6 +224,7 @@ Partial Public Class AddinModule
                     If myResults.Count > 0 Then
                         For i As Integer = 1 To myResults.Count
                             Try
+                                If item IsNot Nothing Then Marshal.ReleaseComObject(item)
                                 item = myResults(i)
 
                                 Dim strBody As String = item.Body
@@ -265,7 +266,7 @@ Partial Public Class AddinModule
                                     End If
                                 End If
 
-                                If Not strBody.Contains(xKey) Then
+                                If xKey = "" OrElse Not strBody.Contains(xKey) Then
                                     Dim msg As String = ""
                                     Dim xSender As String = getSender(item)
 

@@ -342,13 +342,19 @@ Partial Public Class AddinModule
 
         End Try
         Try 'DropDown in RibbonMenu
+            ' The configuration buttons of an earlier call leave the module's container too.
+            For Each oldButton As ADXRibbonButton In AdxRibbonMenu1.Controls.OfType(Of ADXRibbonButton).ToList
+                oldButton.Dispose()
+            Next
             AdxRibbonMenu1.Controls.Clear()
         Catch ex As Exception
 
         End Try
         Try
             ' The install path is stored with a trailing backslash. Registry errors are ignored.
-            My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("InstallPath", My.Application.Info.DirectoryPath & "\", Microsoft.Win32.RegistryValueKind.String)
+            Using rKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect")
+                rKey.SetValue("InstallPath", My.Application.Info.DirectoryPath & "\", Microsoft.Win32.RegistryValueKind.String)
+            End Using
         Catch
         End Try
         ' isoLang 1 selects English captions and any other value selects German. The reload button
@@ -465,7 +471,7 @@ Partial Public Class AddinModule
 
                         Dim rItem As New ADXRibbonItem
                         rItem.Caption = aC._configName
-                        rItem.Id = "adxRibbonItem_c2189763eea946b78904f904e5a1119a"
+                        rItem.Id = "adxRibbonItem_" & Guid.NewGuid.ToString("N")
                         rItem.ImageTransparentColor = System.Drawing.Color.Transparent
                         AdxRibbonDropDown1.Items.Add(rItem)
 

@@ -145,6 +145,7 @@ Namespace Microsoft.Office.Interop.Outlook
         ''' compared without regard to case and joined by And and Or, And binding tighter.
         ''' </summary>
         Public Function Restrict(Filter As String) As Items
+            If Filter.StartsWith("@SQL=") Then Return RestrictDasl(Filter)
             Dim terms As MatchCollection = Regex.Matches(Filter, "\[(?<p>[^\]]+)\]\s*(?<op><>|=)\s*'(?<v>(?:[^']|'')*)'\s*(?<j>\b(?:And|Or)\b)?", RegexOptions.IgnoreCase)
             Dim found As New List(Of Object)
             For Each candidate As Object In mList
@@ -160,6 +161,23 @@ Namespace Microsoft.Office.Interop.Outlook
                     End If
                 Next
                 If anyGroup Then found.Add(candidate)
+            Next
+            Return New Items(Nothing, found)
+        End Function
+
+        ''' <summary>
+        ''' A DASL filter: conditions "schema name" LIKE 'value' joined by OR, % standing for any
+        ''' text. Of the schema names it knows the contacts' Email1Address to Email3Address.
+        ''' </summary>
+        Private Function RestrictDasl(filter As String) As Items
+            Dim names As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {{"8083001f", "Email1Address"}, {"8093001f", "Email2Address"}, {"80a3001f", "Email3Address"}}
+            Dim found As New List(Of Object)
+            For Each candidate As Object In mList
+                For Each t As Match In Regex.Matches(filter, """[^""]*/(?<p>[0-9a-f]{8})""\s+LIKE\s+'(?<v>(?:[^']|'')*)'", RegexOptions.IgnoreCase)
+                    Dim value As Object = PropertyOf(candidate, names(t.Groups("p").Value))
+                    Dim pattern As String = "^" & Regex.Escape(t.Groups("v").Value.Replace("''", "'")).Replace("%", ".*") & "$"
+                    If value IsNot Nothing AndAlso Regex.IsMatch(CStr(value), pattern, RegexOptions.IgnoreCase) Then found.Add(candidate) : Exit For
+                Next
             Next
             Return New Items(Nothing, found)
         End Function

@@ -96,6 +96,9 @@ Public Class AddinJobsTests
         Assert.Equal("Monitored folders", button.Caption)
         host.Answering(AddressOf button.PerformClick)
         Assert.Equal({"Waiting", "Urgent", "Later"}, host.Documents().Select(Function(d) Host.Value(d, "SUBJECT")))
+        ' An item that is no mail is not filed, and the wait cursor goes all the same.
+        host.Answering(Sub() urgent.Items.Add(New Microsoft.Office.Interop.Outlook.ContactItem()))
+        Assert.False(Application.UseWaitCursor)
     End Sub
 
     <Fact>
@@ -160,6 +163,13 @@ Public Class AddinJobsTests
                       "You have received a configuration Message for MailConnect from anna@customer.example" & vbNewLine &
                       "The Message does not contain a valid authentication key authenticating the sender." & vbNewLine &
                       "Do you want to accept the settings from anna@customer.example"}, host.Messages)
+
+        ' Without a domain in the user's own address no key can match: the user is asked, and No keeps the settings.
+        Dim noDomain As New Host(userAddress:="demo") With {.Answer = DialogResult.No}
+        Dim unchecked = noDomain.Mail(Subject, "ConfigPath=" & share & key)
+        noDomain.Answering(Sub() noDomain.Start())
+        Assert.Single(noDomain.Messages)
+        Assert.NotNull(unchecked.Parent)
     End Sub
 
     <Fact>

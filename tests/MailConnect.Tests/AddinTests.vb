@@ -94,6 +94,18 @@ Public Class AddinTests
         Assert.NotEqual(Host.Value(docs(0), "MAIL_MD5"), Host.Value(docs(1), "MAIL_MD5"))
         Assert.Equal("Hello", Host.Value(docs(1), "SUBJECT"))
         Assert.Empty(host.Messages)
+
+        ' A contact of the sender's domain gives the company when the sender is no contact.
+        host.Config("Book", {"SUBJECT:3:3", "COMPANY:10:10"}, "USEADDRESSBOOK=TRUE")
+        host.App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts).Items.Add(New Outlook.ContactItem With {.CompanyName = "Customer Ltd", .Email2Address = "bob@customer.example"})
+        host.Store("Book", note)
+        Assert.Equal("Customer Ltd", Host.Value(host.Documents()(2), "COMPANY"))
+        ' With no configuration chosen in the ribbon the store ends in its error, and the wait cursor goes.
+        host.Addin.AdxRibbonDropDown1.Items.Clear()
+        host.Messages.Clear()
+        host.Store("Auto", note)
+        Assert.Single(host.Messages)
+        Assert.False(Application.UseWaitCursor)
     End Sub
 
     <Fact>
@@ -103,10 +115,11 @@ Public Class AddinTests
         host.Config("Embedded", {"SUBJECT:3:3"}, "MAILFORMAT=3", "SEPERATEFILES=TRUE", "MINATTACHSIZE=1", "MARKMAIL=[{DWDOCID}]")
         host.Config("Pdf", Fields, "MAILFORMAT=1", "MINATTACHSIZE=1")
         host.Start()
-        Dim order = host.Mail("Order", "Please see the attachment.", "big.pdf:1500", "small.txt:10")
+        Dim order = host.Mail("Order", "Please see the attachment <b>now</b>.", "big.pdf:1500", "small.txt:10")
 
         host.Store("Embedded", order)
-        ' The mail's document, stored before its attachment's.
+        ' The mail's document, stored before its attachment's; the plain text keeps its brackets as HTML.
+        Assert.Contains("attachment <b>now</b>.", order.Body)
         Assert.Equal("[1] Order", order.Subject)
         Assert.Contains("DocID 1 - ", order.Body)
         Assert.Equal(Host.Cabinet & "||1||", order.BillingInformation)
@@ -122,6 +135,16 @@ Public Class AddinTests
         Assert.Contains("/EmbeddedFile", embedded)
         Assert.StartsWith("%PDF", plain)
         Assert.DoesNotContain("/EmbeddedFile", plain)
+
+        ' The mail after its attachment goes alone; an attachment name without a dot is the name field whole.
+        host.Config("AtEnd", {"SUBJECT:3:3"}, "SEPERATEFILES=TRUE", "MAILATEND=TRUE")
+        host.Config("Names", {"SUBJECT:3:3", "COMPANY:91:91"})
+        Dim notes = host.Mail("Notes", "See the file.", "README:10")
+        host.Store("AtEnd", notes)
+        host.Store("Names", notes)
+        docs = host.Documents()
+        Assert.Equal({"README", "email.msg", "email.msg", "README"}, docs.Skip(3).SelectMany(AddressOf Host.Files))
+        Assert.Equal("README", Host.Value(docs(5), "COMPANY"))
     End Sub
 
     <Fact>

@@ -16,12 +16,13 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 Public Class Host
     Public Const Cabinet As String = "6c4e2f3a-1d2b-4c5e-8f70-000000000001"
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "MailConnect.Tests", Guid.NewGuid().ToString("N"))
-    Public ReadOnly App As New Outlook.Application("Demo User", "demo@example.com")
+    Public ReadOnly App As Outlook.Application
     Public ReadOnly Messages As New List(Of String)
     Public Answer As DialogResult = DialogResult.Yes
     Public Addin As AddinModule
 
-    Public Sub New(Optional language As String = "1", Optional outlookVersion As String = "16.0.0.0")
+    Public Sub New(Optional language As String = "1", Optional outlookVersion As String = "16.0.0.0", Optional userAddress As String = "demo@example.com")
+        App = New Outlook.Application("Demo User", userAddress)
         Directory.CreateDirectory(Folder)
         Environment.SetEnvironmentVariable("DW_ARCHIVE_DATA", Path.Combine(Folder, "archive"))
         Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\MailConnect", False)
