@@ -346,11 +346,15 @@ Partial Public Class fMain
         Try
             ' InstallPath is written under MailConnect3 only if that key already exists; otherwise
             ' the MailConnect key is created or opened.
-            If My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False) IsNot Nothing Then
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3").SetValue("InstallPath", My.Application.Info.DirectoryPath & "\", RegistryValueKind.String)
+            Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False)
+            If key IsNot Nothing Then
+                key.Close()
+                key = My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect3")
             Else
-                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("InstallPath", My.Application.Info.DirectoryPath & "\", RegistryValueKind.String)
+                key = My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect")
             End If
+            key.SetValue("InstallPath", My.Application.Info.DirectoryPath & "\", RegistryValueKind.String)
+            key.Close()
         Catch ex As Exception
         End Try
 
@@ -368,6 +372,7 @@ Partial Public Class fMain
             Dim key2 As Microsoft.Win32.RegistryKey = If(My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect3", False), My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\MailConnect", False))
             If Not key2 Is Nothing Then
                 sAutoUpdate = CStr(key2.GetValue("AutoUpdate"))
+                key2.Close()
             End If
         Catch ex As Exception
         End Try

@@ -39,10 +39,11 @@ Partial Public Class fMain
 
         Dim dialogInfos = CurFC.GetDialogInfosFromStoresRelation().Dialog
         For Each d As DialogInfo In dialogInfos
+            Dim dialogName As String = ""
             If d.IsDefault Then
-                Dim dialogName As String = IIf(Me.isoLang = 1, " (default)", " (Standard)")
+                dialogName = IIf(Me.isoLang = 1, " (default)", " (Standard)")
             End If
-            _DWDialog.Items.Add(d.DisplayName)
+            _DWDialog.Items.Add(d.DisplayName & dialogName)
             _DWDialogGUID.Items.Add(d.Id.ToString)
         Next
 
@@ -354,7 +355,7 @@ Partial Public Class fMain
     ''' </summary>
     Private Function checkSQL() As Boolean
         Try
-            Dim list As New ArrayList
+            Dim list As ArrayList = Nothing
 
 
             Dim SQL As String = _sqlQuery.Text

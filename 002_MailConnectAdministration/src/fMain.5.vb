@@ -336,7 +336,7 @@ Partial Public Class fMain
                 End If
             End If
         Catch ex As Exception ' Occures if no Internet connection etc.
-            ToolStripStatusUpdate.Text = ex.InnerException.Message
+            ToolStripStatusUpdate.Text = If(ex.InnerException, ex).Message
 
         End Try
 

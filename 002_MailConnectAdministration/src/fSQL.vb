@@ -71,7 +71,7 @@ Public Class fSQL
     ''' failure and keeps the query group G2 disabled.
     ''' </summary>
     Private Function TestSQLConnection() As Boolean
-        Dim tables As New ArrayList
+        Dim tables As ArrayList = Nothing
         If _txtType.SelectedIndex = 0 Then
             tables = cSQL.executeSQLsql(_txtConnectionString.Text, "", False)
         Else
@@ -97,7 +97,7 @@ Public Class fSQL
     End Function
 
     Private Sub TestSQLQuery()
-        Dim tables As New ArrayList
+        Dim tables As ArrayList = Nothing
         Dim sQuery As String = _txtQuery.Text
         If sQuery.Contains("{") And sQuery.Contains("}") Then
             For i = 0 To _dwFields.Items.Count - 1

@@ -74,6 +74,12 @@ Public Class SqlTests
     Public Sub TestConnection_EnablesTheQueryAndListsTablesWithTheirColumns()
         Gui.Run(Sub()
                     InSql(Prepare(), Sub(s)
+                                         ' With no type chosen nothing is connected.
+                                         s._txtType.SelectedIndex = -1
+                                         s._txtConnectionString.Text = MySql
+                                         s._btnTestConnect.PerformClick()
+                                         Assert.False(s.G2.Enabled)
+
                                          s._txtType.SelectedIndex = 1
                                          s._txtDatabase.Text = "mctest"
                                          s._txtConnectionString.Text = MySql.Replace("Pwd=mctest", "Pwd=wrong")
@@ -136,8 +142,16 @@ Public Class SqlTests
                                  s._txtType.SelectedIndex = 1
                                  s._txtConnectionString.Text = MySql
                                  s._btnTestConnect.PerformClick()
-                                 s._txtQuery.Text = "select nothing from customers"
+                                 ' With no type chosen no query runs and nothing is shown; the OK
+                                 ' answers the failed query below.
+                                 s._txtType.SelectedIndex = -1
+                                 s._txtQuery.Text = "select contact from customers"
                                  Gui.Answer(InFSql, "OK")
+                                 s._btnQuery.PerformClick()
+                                 Assert.False(s._btnSave.Enabled)
+
+                                 s._txtType.SelectedIndex = 1
+                                 s._txtQuery.Text = "select nothing from customers"
                                  s._btnQuery.PerformClick()
                                  Assert.Contains("Unknown column", Gui.Seen.Last())
                                  Assert.False(s._btnSave.Enabled)
@@ -166,11 +180,16 @@ Public Class SqlTests
     Public Sub SqlTest_AsksForTheFieldsReplacesTheUserAndSaysWhetherTheSettingsAreValid()
         Gui.Run(Sub()
                     Dim f = Prepare()
-                    f._sqlType.SelectedIndex = 1
+                    f._sqlType.SelectedIndex = -1
                     f._sqlConnection.Text = MySql
                     ' The subquery returns three rows, an error, while %USERNAME% stands in the query.
                     f._sqlQuery.Text = "select contact from customers where id = {SUBJECT} and (select 1 from customers where '%USERNAME%' like '\%USERNAME\%') is null"
-                    Gui.Answer(Type("2"), "OK")
+                    ' With no type chosen no query runs: the field is asked for, and nothing is said to be valid.
+                    Gui.Answer(Type("2"), Type("2"), "OK")
+                    f._btnSQLTest.PerformClick()
+                    Assert.NotEqual("The SQL settings are valid", Gui.Seen.Last())
+
+                    f._sqlType.SelectedIndex = 1
                     f._btnSQLTest.PerformClick()
                     Assert.Equal("The SQL settings are valid", Gui.Seen.Last())
 

@@ -108,7 +108,7 @@ Public Class fMainTests
                     f._DWFC.SelectedIndex = 0
                     Assert.Equal(MailFC, f._DWFCGUID.Text)
                     Assert.Contains("Subject", Gui.Items(f._fDWField))
-                    Assert.Equal({"Store mail", "Store mail (short)"}, Gui.Items(f._DWDialog))
+                    Assert.Equal({"Store mail (default)", "Store mail (short)"}, Gui.Items(f._DWDialog))
                     Dim wc = Global.MailConnectAdministration.My.MyProject.Forms.fWC
                     Assert.Equal({"", "Mail - Mail list"}, Gui.Items(wc._FC))
                     Assert.Equal({"", "6c4e2f3a-1d2b-4c5e-8f70-000000000301"}, Gui.Items(wc._FCID))
@@ -295,7 +295,7 @@ Public Class fMainTests
                     Assert.Equal(first, f.sFileName)
                     Assert.Equal("demo", f._Pass.Text)
                     Assert.Equal("Mail", f._DWFC.Text)
-                    Assert.Equal("Store mail", f._DWDialog.Text)
+                    Assert.Equal("Store mail (default)", f._DWDialog.Text)
                     Assert.Equal("Mail inbox", f._DWWB.Text)
                     Assert.Equal("Filed", f._DWSTMPNAME.Text)
                     Assert.Equal(2, f._MailFormat.SelectedIndex)
