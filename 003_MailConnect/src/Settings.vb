@@ -108,10 +108,10 @@ Friend Class Settings
             If xmlNode IsNot Nothing Then
                 xmlNode.AppendChild(xmlElem)
             Else
-                ' key is also not available, then we have to create the complete branch
+                ' the section is not available either, so the branch is created; appSettings only if missing
                 Try
                     xmlNode = xmlDoc.DocumentElement.SelectSingleNode("/configuration")
-                    xmlNode.AppendChild(xmlDoc.CreateElement("appSettings"))
+                    If xmlNode.SelectSingleNode("appSettings") Is Nothing Then xmlNode.AppendChild(xmlDoc.CreateElement("appSettings"))
 
                     xmlNode = xmlDoc.DocumentElement.SelectSingleNode("/configuration/appSettings")
                     xmlNode.AppendChild(xmlDoc.CreateElement(sSection))

@@ -10,12 +10,18 @@ Module mMAPI
         <DllImport("MAPI32.DLL", EntryPoint:="HrGetOneProp@12", CharSet:=CharSet.Ansi)>
         Public Shared Function HrGetOneProp(ByVal pmp As IntPtr, ByVal ulPropTag As Integer, ByRef ppProp As IntPtr) As Integer
         End Function
+        <DllImport("MAPI32.DLL", EntryPoint:="MAPIAllocateBuffer@8", CharSet:=CharSet.Ansi)>
+        Public Shared Function MAPIAllocateBuffer(ByVal cbSize As UInteger, ByRef lppBuffer As IntPtr) As Integer
+        End Function
         <DllImport("MAPI32.DLL", EntryPoint:="MAPIFreeBuffer@4", CharSet:=CharSet.Ansi)>
         Public Shared Sub MAPIFreeBuffer(ByVal lpBuffer As IntPtr)
         End Sub
         <DllImport("MAPI32.DLL", EntryPoint:="MAPIInitialize@4", CharSet:=CharSet.Ansi)>
         Public Shared Function MAPIInitialize(ByVal lpMapiInit As IntPtr) As Integer
         End Function
+        <DllImport("MAPI32.DLL", EntryPoint:="MAPIUninitialize@0", CharSet:=CharSet.Ansi)>
+        Public Shared Sub MAPIUninitialize()
+        End Sub
         <DllImport("MAPI32.DLL", EntryPoint:="MAPILogonEx@20", CharSet:=CharSet.Ansi)>
         Public Shared Function MAPILogonEx(ByVal ulUIParam As UInteger, <MarshalAs(UnmanagedType.LPWStr)> ByVal lpszProfileName As String, <MarshalAs(UnmanagedType.LPWStr)> ByVal lpszPassword As String, ByVal flFlags As UInteger, ByRef lppSession As IntPtr) As Integer
         End Function
@@ -354,53 +360,60 @@ Module mMAPI
         If addrBook IsNot Nothing Then
             Try
                 Dim lpBuff As IntPtr = IntPtr.Zero
-                Dim lpProp As IntPtr = Marshal.AllocHGlobal(16)
-                Dim lpResolved As IntPtr = Marshal.AllocHGlobal(16)
+                ' A native SPropValue takes 16 bytes in a 32-bit process and 24 in a 64-bit one.
+                Dim cbProp As Integer = 8 + 2 * IntPtr.Size
+                Dim lpProp As IntPtr = IntPtr.Zero
+                MAPI.MAPIAllocateBuffer(cbProp, lpProp)
+                Dim lpResolved As IntPtr = Marshal.AllocHGlobal(8 + 2 * IntPtr.Size)
                 Dim sval As SPropValue
 
-                ' One SPropValue is built by hand in 16 bytes: the tag at offset 0, padding at 4,
-                ' and at 8 the pointer to the ANSI name being resolved. The tag must stay a
-                ' PT_STRING8 one because the name is written with StringToHGlobalAnsi.
+                ' One SPropValue is built by hand: the tag at offset 0, padding at 4, and at 8 the
+                ' pointer to the ANSI name being resolved. It comes from MAPIAllocateBuffer, since
+                ' ResolveName frees it with MAPIFreeBuffer when it puts the resolved entry's
+                ' properties in its place. The tag must stay a PT_STRING8 one because the name is
+                ' written with StringToHGlobalAnsi.
                 Marshal.WriteInt32(lpProp, MAPI.PR_DISPLAY_NAME)
-                Marshal.WriteInt32(New IntPtr(lpProp.ToInt32() + 4), 0)
+                Marshal.WriteInt32(lpProp, 4, 0)
                 lpBuff = Marshal.StringToHGlobalAnsi(exchangeAddress)
-                Marshal.WriteInt64(New IntPtr(lpProp.ToInt32() + 8), lpBuff.ToInt32())
+                Marshal.WriteInt64(lpProp, 8, lpBuff.ToInt64())
 
-                ' This block is an ADRLIST with one ADRENTRY. The reads after ResolveName take
-                ' offset 8 as the count of 16-byte SPropValues and offset 12 as the pointer to
-                ' them, so these offsets must stay in step with those reads.
+                ' This block is an ADRLIST with one ADRENTRY, which starts at IntPtr.Size. The reads
+                ' after ResolveName take IntPtr.Size + 4 as the count of SPropValues and
+                ' IntPtr.Size + 8 as the pointer to them, so these offsets must stay in step with
+                ' those reads.
                 Marshal.WriteInt32(lpResolved, 1)              ' Resolved names array size
-                Marshal.WriteInt32(New IntPtr(lpResolved.ToInt32() + 4), 0)          ' Padding for 64 bit alignmen
-                Marshal.WriteInt32(New IntPtr(lpResolved.ToInt32() + 8), 1)          ' Number of resolved names
-                Marshal.WriteInt32(New IntPtr(lpResolved.ToInt32() + 12), lpProp.ToInt32()) ' DL_NAM array
+                Marshal.WriteInt32(lpResolved, IntPtr.Size, 0)          ' Reserved, after the padding for 64 bit alignment
+                Marshal.WriteInt32(lpResolved, IntPtr.Size + 4, 1)          ' Number of resolved names
+                Marshal.WriteIntPtr(lpResolved, IntPtr.Size + 8, lpProp) ' DL_NAM array
 
                 Try
                     Dim result As Integer = addrBook.ResolveName(0, MAPI.MAPI_DIALOG, Nothing, lpResolved)
 
                     If result = MAPI.S_OK Then
                         sval = New SPropValue
-                        ' The count and array are read back from offsets 8 and 12 after the call
+                        ' The count and array are read back from the entry after the call
                         ' rather than reused from lpProp, because ResolveName replaces the entry's
                         ' property array with the properties of the resolved entry.
-                        Dim numMatched As Integer = Marshal.ReadInt32(New IntPtr(lpResolved.ToInt32() + 8))
-                        Dim firstMatch As IntPtr = New IntPtr(Marshal.ReadInt32(New IntPtr(lpResolved.ToInt32() + 12)))
+                        Dim numMatched As Integer = Marshal.ReadInt32(lpResolved, IntPtr.Size + 4)
+                        Dim firstMatch As IntPtr = Marshal.ReadIntPtr(lpResolved, IntPtr.Size + 8)
 
                         For j As Integer = 0 To numMatched - 1
-                            ' Each SPropValue is 16 bytes, so entry j starts at 16 * j. Only the
+                            ' Each SPropValue is cbProp bytes, so entry j starts at cbProp * j. Only the
                             ' PR_ENTRYID entry is acted on and the others are skipped.
-                            sval = CType(Marshal.PtrToStructure(New IntPtr(firstMatch.ToInt32() + 16 * j), GetType(SPropValue)), SPropValue)
+                            Dim lpVal As IntPtr = New IntPtr(firstMatch.ToInt64() + cbProp * j)
+                            sval = CType(Marshal.PtrToStructure(lpVal, GetType(SPropValue)), SPropValue)
                             If sval.ulPropTag = MAPI.PR_ENTRYID Then
                                 Dim lpResolvedObject As IntPtr = IntPtr.Zero
                                 Dim lpPropArray As IntPtr = IntPtr.Zero
                                 Dim lpulObjType As UInteger = 0
 
-                                ' An SPropValue of type PT_BINARY carries an SBinary in its 8-byte
+                                ' An SPropValue of type PT_BINARY carries an SBinary in its
                                 ' value. The byte count sits in the low 32 bits and the buffer
-                                ' pointer in the high 32 bits, which holds only for 32-bit
-                                ' pointers. For example, a value of &H0012345600000010 gives a
+                                ' pointer at offset 8 + IntPtr.Size, in a 32-bit process the high
+                                ' 32 bits. For example, a value of &H0012345600000010 there gives a
                                 ' 16-byte entry ID at address &H00123456.
                                 Dim lpbEid As UInteger = CUInt(sval.Value And &HFFFFFFFFL)
-                                Dim lpEid As IntPtr = New IntPtr(sval.Value >> 32)
+                                Dim lpEid As IntPtr = Marshal.ReadIntPtr(lpVal, 8 + IntPtr.Size)
 
                                 ' Open the entry ID provided by the ResolveName
                                 result = addrBook.OpenEntry(lpbEid, lpEid, IntPtr.Zero, 0, lpulObjType, lpResolvedObject)
@@ -411,22 +424,22 @@ Module mMAPI
                                             Dim pval As IntPtr = IntPtr.Zero
                                             sval = CType(Marshal.PtrToStructure(lpPropArray, GetType(SPropValue)), SPropValue)
                                             ' A multi-valued string holds an SLPSTRArray in the
-                                            ' same 8 bytes. The low 32 bits are the count and the
-                                            ' high 32 bits point to an array of string pointers,
-                                            ' which the loop walks 4 bytes per pointer.
+                                            ' same way. The low 32 bits are the count and the
+                                            ' pointer at offset 8 + IntPtr.Size points to an array
+                                            ' of string pointers, which the loop walks one by one.
                                             Dim dwCount As Integer = CInt(sval.Value And &HFFFFFFFFL)
-                                            Dim lpszW As IntPtr = New IntPtr(sval.Value >> 32)
+                                            Dim lpszW As IntPtr = Marshal.ReadIntPtr(lpPropArray, 8 + IntPtr.Size)
                                             Dim ix As Integer = 0
                                             Do While ix < dwCount
-                                                smtpAddress = Marshal.PtrToStringAnsi(New IntPtr(Marshal.ReadInt32(New IntPtr(lpszW.ToInt32() + 4 * ix))))
-                                                Dim index As Integer = smtpAddress.IndexOf("SMTP:")
+                                                Dim proxy As String = Marshal.PtrToStringAnsi(Marshal.ReadIntPtr(lpszW, IntPtr.Size * ix))
+                                                Dim index As Integer = proxy.IndexOf("SMTP:")
                                                 ' Only an uppercase "SMTP:" at position 0 matches,
                                                 ' and in Exchange proxy lists it marks the primary
                                                 ' address. Lowercase "smtp:" entries are secondary
                                                 ' and are passed over. The Substring drops the five
                                                 ' prefix characters and keeps the rest.
                                                 If index = 0 Then
-                                                    smtpAddress = smtpAddress.Substring(5, smtpAddress.Length - 5)
+                                                    smtpAddress = proxy.Substring(5, proxy.Length - 5)
                                                     Return smtpAddress.ToLower
                                                 End If
                                                 ix += 1
@@ -448,15 +461,17 @@ Module mMAPI
                 Catch ex As Exception
                     If mMail._dL Then cLogger.log(ex.Message)
                 Finally
-                    ' Only the three buffers allocated in this method are freed here.
+                    ' The entry's property array, the one built here or the one ResolveName put in
+                    ' its place, belongs to this method and goes back through MAPIFreeBuffer.
                     Marshal.FreeHGlobal(lpBuff)
-                    Marshal.FreeHGlobal(lpProp)
+                    MAPI.MAPIFreeBuffer(Marshal.ReadIntPtr(lpResolved, IntPtr.Size + 8))
                     Marshal.FreeHGlobal(lpResolved)
                 End Try
             Catch ex As Exception
                 If mMail._dL Then cLogger.log(ex.Message)
             Finally
                 Marshal.ReleaseComObject(addrBook)
+                MAPI.MAPIUninitialize()
             End Try
         End If
         Return smtpAddress.ToLower
@@ -492,7 +507,8 @@ Module mMAPI
                                         ' releasing lpAbObj in the Finally leaves the wrapper
                                         ' holding the object. That Finally runs even on the
                                         ' Return. The caller owns the returned IAddrBook and must
-                                        ' release it, as GetSMTPAddress does.
+                                        ' release it and then call MAPIUninitialize, as
+                                        ' GetSMTPAddress does.
                                         Dim int As Object = Marshal.GetObjectForIUnknown(lpAbObj)
                                         If int IsNot Nothing Then
                                             Return CType(int, IAddrBook)
@@ -516,6 +532,8 @@ Module mMAPI
             Else
                 If mMail._dL Then cLogger.log("MAPI can not be initialized.")
             End If
+            ' No address book is handed out, so the initialization ends here.
+            MAPI.MAPIUninitialize()
         End If
         Return Nothing
     End Function
@@ -532,9 +550,10 @@ Module mMAPI
         Dim lpPropArray As IntPtr = IntPtr.Zero
         Dim lpMAPIProp As IntPtr = IntPtr.Zero
         Dim lpUnknown As IntPtr = IntPtr.Zero
+        Dim mapiInit As Boolean = False
 
         Try
-            MAPI.MAPIInitialize(IntPtr.Zero)
+            mapiInit = (MAPI.MAPIInitialize(IntPtr.Zero) = MAPI.S_OK)
             ' GetIUnknownForObject and QueryInterface each add a reference. That is why both
             ' pointers are released separately in the Finally, along with the MAPI-allocated
             ' property buffer.
@@ -561,6 +580,7 @@ Module mMAPI
             If lpPropArray <> IntPtr.Zero Then MAPI.MAPIFreeBuffer(lpPropArray)
             If lpMAPIProp <> IntPtr.Zero Then Marshal.Release(lpMAPIProp)
             If lpUnknown <> IntPtr.Zero Then Marshal.Release(lpUnknown)
+            If mapiInit Then MAPI.MAPIUninitialize()
         End Try
 
         Return cString.ToLower

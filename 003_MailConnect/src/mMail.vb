@@ -705,20 +705,16 @@ Module mMail
                 Return True
             End If
 
-            Dim oldInt1 As Long = versionInfo.FileMajorPart * 100000000
-            oldInt1 += (versionInfo.FileMinorPart * 1000000)
-            oldInt1 += (versionInfo.FileBuildPart * 10000)
-            oldInt1 += versionInfo.FilePrivatePart
+            ' Compared part by part, so a large build or private part never counts as a higher
+            ' minor or major version.
+            Dim oldVersion As New Version(versionInfo.FileMajorPart, versionInfo.FileMinorPart, versionInfo.FileBuildPart, versionInfo.FilePrivatePart)
 
-            Dim newInt1 As Long = versionInfoNew.FileMajorPart * 100000000
-            newInt1 += versionInfoNew.FileMinorPart * 1000000
-            newInt1 += versionInfoNew.FileBuildPart * 10000
-            newInt1 += versionInfoNew.FilePrivatePart
+            Dim newVersion As New Version(versionInfoNew.FileMajorPart, versionInfoNew.FileMinorPart, versionInfoNew.FileBuildPart, versionInfoNew.FilePrivatePart)
 
 
             ' False only when the library beside the add-in is older than the one in _gapiPath.
             ' Equal or newer counts as current.
-            If oldInt1 < newInt1 Then
+            If oldVersion < newVersion Then
                 Return False
             Else
                 Return True

@@ -14,10 +14,11 @@ Module mSMTP
         Dim lpData As IntPtr = IntPtr.Zero
         Dim lpMAPIProp As IntPtr = IntPtr.Zero
         Dim pIMAPIProp As IntPtr = IntPtr.Zero
+        Dim mapiInit As Boolean = False
 
         Try
             ' Initialize MAPI
-            MAPI.MAPIInitialize(IntPtr.Zero)
+            mapiInit = (MAPI.MAPIInitialize(IntPtr.Zero) = MAPI.S_OK)
 
             'get interface of mail
             pIMAPIProp = Marshal.GetIUnknownForObject(oMAPIObject)
@@ -67,6 +68,8 @@ Module mSMTP
             If pIMAPIProp <> IntPtr.Zero Then
                 Marshal.Release(pIMAPIProp)
             End If
+
+            If mapiInit Then MAPI.MAPIUninitialize()
         End Try
 
         ' Every failure path leaves result empty, so callers get "" on failure and lower-case text
@@ -82,6 +85,7 @@ Module mSMTP
         Declare Sub MAPIFreeBuffer Lib "MAPI32.DLL" Alias "MAPIFreeBuffer@4" (ByVal lpBuffer As IntPtr)
         Declare Function MAPIInitialize Lib "MAPI32.DLL" Alias "MAPIInitialize@4" _
            (ByVal lpMapiInit As IntPtr) As Integer
+        Declare Sub MAPIUninitialize Lib "MAPI32.DLL" Alias "MAPIUninitialize@0" ()
         ''' <summary>
         ''' This is 20 bytes: five 4-byte arguments, with the two strings passed as pointers.
         ''' </summary>

@@ -46,9 +46,11 @@ Partial Public Class mySettingsPage
     Private Sub setRegPath()
         regPath = "SOFTWARE\MailConnect"
         Try
-            If My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\MailConnect3", False) IsNot Nothing Then
-                regPath = "SOFTWARE\MailConnect3"
-            End If
+            Using oKey As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\MailConnect3", False)
+                If oKey IsNot Nothing Then
+                    regPath = "SOFTWARE\MailConnect3"
+                End If
+            End Using
         Catch ex As Exception
 
         End Try
@@ -80,6 +82,7 @@ Partial Public Class mySettingsPage
             oRkey = My.Computer.Registry.CurrentUser.OpenSubKey(regPath, False)
             If oRkey IsNot Nothing Then
                 sBuf = CStr(oRkey.GetValue("AutoUpdate"))
+                oRkey.Close()
             End If
         Catch
         End Try
@@ -115,7 +118,9 @@ Partial Public Class mySettingsPage
         ' still appears.
         Try
             ' Set Values.
-            My.Computer.Registry.CurrentUser.CreateSubKey(regPath).SetValue("ConfigPath", _sPathBox.Text, RegistryValueKind.String)
+            Using oKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(regPath)
+                oKey.SetValue("ConfigPath", _sPathBox.Text, RegistryValueKind.String)
+            End Using
 
         Catch
         End Try
@@ -132,7 +137,9 @@ Partial Public Class mySettingsPage
         Try
             ' Set Values.
 
-            My.Computer.Registry.CurrentUser.CreateSubKey(regPath).SetValue("AutoUpdate", _chkAutoUpdate.Checked.ToString, RegistryValueKind.String)
+            Using oKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(regPath)
+                oKey.SetValue("AutoUpdate", _chkAutoUpdate.Checked.ToString, RegistryValueKind.String)
+            End Using
         Catch
         End Try
     End Sub
@@ -163,7 +170,9 @@ Partial Public Class mySettingsPage
 
         Try
             ' Set Values.
-            My.Computer.Registry.CurrentUser.CreateSubKey(regPath).SetValue("GAPIPath", _txtGAPIPath.Text, RegistryValueKind.String)
+            Using oKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(regPath)
+                oKey.SetValue("GAPIPath", _txtGAPIPath.Text, RegistryValueKind.String)
+            End Using
 
 
         Catch
@@ -181,7 +190,9 @@ Partial Public Class mySettingsPage
             Try
                 ' Set Values.
 
-                My.Computer.Registry.CurrentUser.CreateSubKey(regPath).SetValue("Language", CStr(isoLang), RegistryValueKind.String)
+                Using oKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(regPath)
+                    oKey.SetValue("Language", CStr(isoLang), RegistryValueKind.String)
+                End Using
             Catch
             End Try
 
