@@ -42,31 +42,30 @@ Public Class cPDF
                ' Register PDF writer plugin
                Vintasoft.Imaging.ImagingGlobalSettings.RegisterPdfWriter("YOUR_VINTASOFT_PDF_WRITER_REGISTRATION_CODE")
 
-               Dim oPdf As New Vintasoft.Pdf.PdfDocument(sPath)
-               'update pdf keywords
-               Dim lang As String = oPdf.DocumentViewMode.ToString
-               If oPdf.EmbeddedFiles Is Nothing Then
-                  oPdf.EmbeddedFiles = New Vintasoft.Pdf.Tree.PdfEmbeddedFileSpecificationDictionary(oPdf)
-               End If
+               Using oPdf As New Vintasoft.Pdf.PdfDocument(sPath)
+                  'update pdf keywords
+                  Dim lang As String = oPdf.DocumentViewMode.ToString
+                  If oPdf.EmbeddedFiles Is Nothing Then
+                     oPdf.EmbeddedFiles = New Vintasoft.Pdf.Tree.PdfEmbeddedFileSpecificationDictionary(oPdf)
+                  End If
 
-               ' The message file must already be in the same folder as the HTML file.
-               Dim strInvoice As String = Mid(sFile, 1, InStrRev(sFile, "\")) & "email.msg"
-               Dim pdfInvoiceXml As New Vintasoft.Pdf.Tree.PdfEmbeddedFile(oPdf, strInvoice)
-               Dim pdfInvoiceSpec As New Vintasoft.Pdf.Tree.PdfEmbeddedFileSpecification(strInvoice, pdfInvoiceXml)
+                  ' The message file must already be in the same folder as the HTML file.
+                  Dim strInvoice As String = Mid(sFile, 1, InStrRev(sFile, "\")) & "email.msg"
+                  Dim pdfInvoiceXml As New Vintasoft.Pdf.Tree.PdfEmbeddedFile(oPdf, strInvoice)
+                  Dim pdfInvoiceSpec As New Vintasoft.Pdf.Tree.PdfEmbeddedFileSpecification(strInvoice, pdfInvoiceXml)
 
-               ' isoLang 1 selects the English description. Any other value selects German.
-               If isoLang = 1 Then
-                  pdfInvoiceSpec.Description = "Original Email Message"
-               Else
-                  pdfInvoiceSpec.Description = "Original Email Nachricht"
-               End If
+                  ' isoLang 1 selects the English description. Any other value selects German.
+                  If isoLang = 1 Then
+                     pdfInvoiceSpec.Description = "Original Email Message"
+                  Else
+                     pdfInvoiceSpec.Description = "Original Email Nachricht"
+                  End If
 
-               oPdf.EmbeddedFiles.Add(pdfInvoiceSpec)
-               ' Changes are saved into sPath itself. Disposing the document releases the file
-               ' before it is copied and deleted.
-               oPdf.SaveChanges()
-               oPdf.Dispose()
-               oPdf = Nothing
+                  oPdf.EmbeddedFiles.Add(pdfInvoiceSpec)
+                  ' Changes are saved into sPath itself. Disposing the document releases the file
+                  ' before it is copied and deleted.
+                  oPdf.SaveChanges()
+               End Using
 
                ' Overwrites an existing email.pdf.
                IO.File.Copy(sPath, Mid(sFile, 1, InStrRev(sFile, "\")) & "\email.pdf", True)

@@ -143,7 +143,7 @@ Module myDocuWare
 
     Private Sub GetDialog()
         cLogger.log("Get Dialog")
-        Connect()
+        If serviceCon Is Nothing Then Connect()
         If bOrgFailed Then
             If isoLang = 1 Then
                 TopMostMsgBox.Show("Your license code is only valid for usage with the DocuWare organization: " & licOrg)
@@ -163,7 +163,7 @@ Module myDocuWare
                         _currentConfig._DialogDefS = myDialog.GetDialogFromSelfRelation()
                     End If
                 Next
-                If _currentConfig._DialogDefS Is Nothing Then _currentConfig._DialogDefS = mLoadDialogDefault.GetDialogFromSelfRelation
+                If _currentConfig._DialogDefS Is Nothing Then _currentConfig._DialogDefS = If(mLoadDialogDefault, mLoadDialog).GetDialogFromSelfRelation
 
                 cLogger.log("Get Dialog success")
 
@@ -198,20 +198,20 @@ Module myDocuWare
                             Vintasoft.Imaging.ImagingGlobalSettings.RegisterImaging("Jane Doe", "licensing@vendor.example", "<VINTASOFT_IMAGING_LICENSE_KEY>")
                             Vintasoft.Imaging.ImagingGlobalSettings.RegisterPdfReader("<VINTASOFT_PDF_READER_LICENSE_KEY>")
                             Vintasoft.Imaging.ImagingGlobalSettings.RegisterPdfWriter("<VINTASOFT_PDF_WRITER_LICENSE_KEY>")
-                            Dim tf As New Vintasoft.Imaging.Codecs.Tiff.TiffFile(sfile)
-                            Dim encodeOne As New Vintasoft.Imaging.Codecs.TiffEncoder(True)
-                            Dim encodeOOne As New Vintasoft.Imaging.Codecs.TiffEncoder(False)
-                            encodeOne.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
-                            encodeOOne.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
-                            For l As Integer = 0 To tf.Pages.Count - 1
-                                If l = 0 Then
-                                    tf.Pages(l).Save(sfile & ".tmp", encodeOne)
-                                Else
-                                    tf.Pages(l).Save(sfile & ".tmp", encodeOOne)
-                                End If
-                            Next
+                            Using tf As New Vintasoft.Imaging.Codecs.Tiff.TiffFile(sfile)
+                                Dim encodeOne As New Vintasoft.Imaging.Codecs.TiffEncoder(True)
+                                Dim encodeOOne As New Vintasoft.Imaging.Codecs.TiffEncoder(False)
+                                encodeOne.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
+                                encodeOOne.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
+                                For l As Integer = 0 To tf.Pages.Count - 1
+                                    If l = 0 Then
+                                        tf.Pages(l).Save(sfile & ".tmp", encodeOne)
+                                    Else
+                                        tf.Pages(l).Save(sfile & ".tmp", encodeOOne)
+                                    End If
+                                Next
 
-                            tf.Dispose()
+                            End Using
                             IO.File.Copy(sfile & ".tmp", sfile, True)
                             IO.File.Delete(sfile & ".tmp")
                         ElseIf sfile.ToUpper.EndsWith("PDF") And _currentConfig._convertG4Pdf Then
@@ -220,9 +220,9 @@ Module myDocuWare
                     Next
                 End If
                 For Each s_file As String In sFiles
-                    Dim replacePlus As String = Replace(s_file, "+", "-")
+                    Dim replacePlus As String = s_file.Substring(0, s_file.Length - IO.Path.GetFileName(s_file).Length) & Replace(IO.Path.GetFileName(s_file), "+", "-")
                     If IO.File.Exists(s_file) Then
-                        If s_file.Contains("+") Then
+                        If replacePlus <> s_file Then
                             IO.File.Copy(s_file, replacePlus, True)
                             IO.File.Delete(s_file)
                         End If
@@ -235,7 +235,7 @@ Module myDocuWare
                     sFiles = n_FilesToSave.ToArray(GetType(String))
                 End If
             Catch ex As Exception
-
+                cLogger.log(ex.Message)
             End Try
 
 
@@ -296,7 +296,9 @@ Module myDocuWare
                                 End If
                             Next
 
-                            If fieldDef.DWFieldType = 0 Then
+                            If fieldDef Is Nothing Then
+                                cLogger.log($"No field {dwField._FieldName} in the file cabinet")
+                            ElseIf fieldDef.DWFieldType = 0 Then
                                 'string
                                 Try
                                     indexFields.Add(DocumentIndexField.Create(fieldDef.DBFieldName, Mid(Trim(dwField._FieldValue), 1, fieldDef.Length).ToString()))
@@ -467,7 +469,8 @@ Module myDocuWare
                 End If
             End If
         Catch ex As Exception
-
+            cLogger.log(ex.Message)
+            Return False
         End Try
         Dim ss As String = _currentConfig._stampName
 
@@ -517,6 +520,7 @@ Module myDocuWare
                 Next
                 Exit For
             Next
+            Return True
         Catch ex As Exception
             TopMostMsgBox.Show("Error Placing Stamp on document" & vbNewLine & ex.Message)
         End Try
@@ -757,6 +761,7 @@ Module myDocuWare
         Dim fileDownload As New FileDownload With {.TargetFileType = FileDownloadType.Auto}
         Dim docDownload = document.PostToFileDownloadRelationForStreamAsync(fileDownload).Result
         Dim fs = IO.File.Create(IO.Path.GetFileName(docDownload.ContentHeaders.ContentDisposition.FileName))
+        fs.Close()
         Return docDownload.Content
 
     End Function
@@ -782,7 +787,7 @@ Module myDocuWare
                 Try
                     Dim FcId = _currentConfig._myGUID
                     If _currentConfig._myWBGUID <> "" Then FcId = _currentConfig._myWBGUID
-                    If _currentConfig._myGUID = "99999" Then
+                    If _currentConfig._myWBGUID = "99999" Then
                         For Each fcinner As FileCabinet In serviceCon.Organizations(0).GetFileCabinetsFromFilecabinetsRelation.FileCabinet
                             If fcinner.IsBasket = True And fcinner.Default = True Then
                                 FcId = fcinner.Id
@@ -817,9 +822,9 @@ Module myDocuWare
 
                         Dim file = myPath & IO.Path.GetFileName(doc.Sections(0).OriginalFileName)
 
-                        Dim streamDownload As IO.FileStream = IO.File.Create(file)
-                        doc.Sections(0).GetSectionFromSelfRelation().GetStreamFromFileDownloadRelation().CopyTo(streamDownload)
-                        streamDownload.Close()
+                        Using streamDownload As IO.FileStream = IO.File.Create(file), streamServer As IO.Stream = doc.Sections(0).GetSectionFromSelfRelation().GetStreamFromFileDownloadRelation()
+                            streamServer.CopyTo(streamDownload)
+                        End Using
 
                         Return file
                     End If

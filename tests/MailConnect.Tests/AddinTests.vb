@@ -71,7 +71,8 @@ Public Class AddinTests
     <Fact>
     Public Sub StoreFilesEachSelectedMailWithItsIndexAndFilteredAttachments()
         Dim host As New Host()
-        host.Config("Auto", Fields.Concat({"COMPANY:0:0:FOLDER#3", "CUSTOMER_NO:0:0", "TAGS:0:0", "SENT_ON:4:4"}).ToArray(),
+        ' REMARK, with a value, is no field of the file cabinet: it is left out.
+        host.Config("Auto", Fields.Concat({"COMPANY:0:0:FOLDER#3", "CUSTOMER_NO:0:0", "TAGS:0:0", "SENT_ON:4:4", "REMARK:0:0:none"}).ToArray(),
                     "MAILFORMAT=0", "USEFILTER=TRUE", "ATTACHMENTFILTER=*.pdf", "MAILATEND=TRUE",
                     "SUBJECTKEYSTART=[A-", "SUBJECTKEYEND=]", "SUBJECTKEYFIELD=CUSTOMER_NO", "BODYKEYSTART=Tags: ", "BODYKEYEND=#", "BODYKEYFIELD=TAGS")
         host.Start()
@@ -94,6 +95,12 @@ Public Class AddinTests
         Assert.NotEqual(Host.Value(docs(0), "MAIL_MD5"), Host.Value(docs(1), "MAIL_MD5"))
         Assert.Equal("Hello", Host.Value(docs(1), "SUBJECT"))
         Assert.Empty(host.Messages)
+
+        ' A file cabinet the user cannot open: the store says so and files nothing.
+        host.Config("Gone", Fields, "FILECABINET=6c4e2f3a-1d2b-4c5e-8f70-000000000009")
+        host.Store("Gone", host.Mail("Lost", "Nowhere."))
+        Assert.Contains("The filecabinet could not be opened", host.Messages)
+        Assert.Equal(2, host.Documents().Count)
     End Sub
 
     <Fact>
