@@ -74,41 +74,41 @@ Partial Public Class fMain
     ''' they are left out, and a copy of the list is walked while the provider adds them.
     ''' </summary>
     Private Sub ResetErrorProvider()
-        For Each incc In G2.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G2.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G3.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G3.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G4.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G4.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G5.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G5.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G6.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G6.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G7.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G7.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G8.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G8.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G9.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G9.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
-        For Each incc In G10.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
-            ErrorProvider1.SetIconAlignment(incc, ErrorIconAlignment.TopLeft)
-            ErrorProvider1.SetError(incc, "")
+        For Each ctl In G10.Controls.Cast(Of Control).Where(Function(c) Not TypeOf c Is UserControl).ToList()
+            ErrorProvider1.SetIconAlignment(ctl, ErrorIconAlignment.TopLeft)
+            ErrorProvider1.SetError(ctl, "")
         Next
     End Sub
     ''' <summary>
@@ -199,7 +199,7 @@ Partial Public Class fMain
                 _btnConnect.Enabled = False
                 _btnDisconnect.Enabled = True
             Catch ex As Exception
-                log(ex.Message.ToString())
+                log(ex.Message)
                 Try
                     log(ex.StackTrace.ToString)
                 Catch ex2 As Exception
@@ -244,7 +244,7 @@ Partial Public Class fMain
             If _DWServer.Text = "" Then _DWServer.Text = SettingsDW.GetSetting("Server", _GapiPath.Text + "\DocuWare.Gapi.dll.settings")
             If _DWPort.Text = "" Then _DWPort.Text = SettingsDW.GetSetting("Port", _GapiPath.Text + "\DocuWare.Gapi.dll.settings")
             _G1.Enabled = True
-            _G2.Enabled = True
+            G2.Enabled = True
         End If
     End Sub
     ''' <summary>
@@ -253,7 +253,7 @@ Partial Public Class fMain
     ''' </summary>
     Private Sub DoInit()
         _G1.Enabled = True
-        _G2.Enabled = True
+        G2.Enabled = True
         _ButtonInstGapi.Text = IIf(isoLang = 1, "Update", "Aktualisieren")
         LoadGAPIConnection()
         G3.Enabled = False
@@ -301,8 +301,7 @@ Partial Public Class fMain
             Else
                 sText = "Das Feld """ & _fLabel.Text & """ wurde der Liste von Feldern nicht hinzugefügt und somit nicht gespeichert." & vbNewLine & "Wollen Sie wirklich fortfahren ohne das Feld zu speichern?"
             End If
-            Dim aa As Integer = MsgBox(sText, MsgBoxStyle.YesNo)
-            If aa = vbNo Then
+            If MsgBox(sText, MsgBoxStyle.YesNo) = vbNo Then
                 bSaved = False
                 e.Cancel = True
                 Exit Sub
@@ -405,10 +404,10 @@ Partial Public Class fMain
             DeutschToolStripMenuItem.Checked = False
         End If
 
-        ' Everything is disabled here. DoInit then re-enables _G1 and _G2 and disconnects any
+        ' Everything is disabled here. DoInit then re-enables _G1 and G2 and disconnects any
         ' earlier session.
         _G1.Enabled = False
-        _G2.Enabled = False
+        G2.Enabled = False
         G3.Enabled = False
         G4.Enabled = False
         G5.Enabled = False
@@ -430,7 +429,7 @@ Partial Public Class fMain
             ' The first command-line argument is taken as a configuration file path and is loaded
             ' only if the file exists. Load errors are ignored so the form still opens.
             If My.Application.CommandLineArgs.Count > 0 Then
-                Dim sFN As String = My.Application.CommandLineArgs.Item(0).ToString
+                Dim sFN As String = My.Application.CommandLineArgs(0)
                 If File.Exists(sFN) Then
                     sFileName = sFN
                     LoadFromFile()

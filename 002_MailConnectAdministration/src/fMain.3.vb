@@ -37,14 +37,13 @@ Partial Public Class fMain
         _DWDialog.Text = ""
         _DWDialogGUID.Text = ""
 
-        Dim dialogInfos = CurFC.GetDialogInfosFromStoresRelation().Dialog
-        For Each d As DialogInfo In dialogInfos
+        For Each d As DialogInfo In CurFC.GetDialogInfosFromStoresRelation().Dialog
             Dim dialogName As String = ""
             If d.IsDefault Then
                 dialogName = IIf(Me.isoLang = 1, " (default)", " (Standard)")
             End If
             _DWDialog.Items.Add(d.DisplayName & dialogName)
-            _DWDialogGUID.Items.Add(d.Id.ToString)
+            _DWDialogGUID.Items.Add(d.Id)
         Next
 
         fWC._FC.Items.Clear()
@@ -55,11 +54,10 @@ Partial Public Class fMain
         fWC._FC.Items.Add("")
         fWC._FCID.Items.Add("")
 
-        Dim dialogs = CurFC.GetDialogInfosFromDialogsRelation().Dialog
-        For Each d As DialogInfo In dialogs
+        For Each d As DialogInfo In CurFC.GetDialogInfosFromDialogsRelation().Dialog
             If d.Type = DialogTypes.InfoDialog Then
                 fWC._FC.Items.Add(CurFC.Name & " - " & d.DisplayName)
-                fWC._FCID.Items.Add(d.Id.ToString)
+                fWC._FCID.Items.Add(d.Id)
             End If
         Next
 
@@ -300,8 +298,8 @@ Partial Public Class fMain
             End If
         End If
 
-        ' Chr(34) adds the double quote to the forbidden set.
-        Dim ch As String = "!@#$%^&*()+=-[]\';,./{}|:<>?" & Chr(34)
+        ' ControlChars.Quote adds the double quote to the forbidden set.
+        Dim ch As String = "!@#$%^&*()+=-[]\';,./{}|:<>?" & ControlChars.Quote
 
         For i As Integer = 0 To ch.Length - 1
             If Me._fLabel.Text.Contains(ch.Chars(i)) Then

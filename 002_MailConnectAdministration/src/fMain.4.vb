@@ -218,7 +218,7 @@ Partial Public Class fMain
         _fDWFieldType.SelectedIndex = _fDWField.SelectedIndex
         _fDWFieldDB.SelectedIndex = _fDWField.SelectedIndex
         _fDWFieldLength.SelectedIndex = _fDWField.SelectedIndex
-        Dim _ActChars As String = "!@#$%^&*()+=-[]\';,./{}|:<>?" & Chr(34)
+        Dim _ActChars As String = "!@#$%^&*()+=-[]\';,./{}|:<>?" & ControlChars.Quote
         Dim sName As String = _fDWField.Text
         For index As Integer = 0 To _ActChars.Length - 1
             sName = Replace(sName, _ActChars(index), " ")

@@ -587,7 +587,7 @@ Partial Public Class fMain
         _DWWB.SelectedIndex = _DWWBGUID.SelectedIndex
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles _CBXSTMP.CheckedChanged
+    Private Sub _CBXSTMP_CheckedChanged(sender As Object, e As EventArgs) Handles _CBXSTMP.CheckedChanged
         _DWSTMPNAME.Enabled = _CBXSTMP.Checked
         If Not _CBXSTMP.Checked Then
             _DWSTMPNAME.SelectedIndex = -1
@@ -599,11 +599,11 @@ Partial Public Class fMain
         _DWSTMPID.SelectedIndex = _DWSTMPNAME.SelectedIndex
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged_1(sender As Object, e As EventArgs) Handles chkNewMonitor.CheckedChanged
+    Private Sub chkNewMonitor_CheckedChanged(sender As Object, e As EventArgs) Handles chkNewMonitor.CheckedChanged
 
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged_2(sender As Object, e As EventArgs) Handles chkSubs.CheckedChanged
+    Private Sub chkSubs_CheckedChanged(sender As Object, e As EventArgs) Handles chkSubs.CheckedChanged
 
     End Sub
 

@@ -1661,7 +1661,7 @@ Partial Class fMain
         '
         Me.UpdateController.ApplicationId = New System.Guid("00000000-0000-0000-0000-000000000000")
         Me.UpdateController.BypassProxyOnLocal = True
-        Me.UpdateController.ElevationType = CType(2, Kjs.AppLife.Update.Controller.UpdateElevationType)
+        Me.UpdateController.ElevationType = Kjs.AppLife.Update.Controller.UpdateElevationType.UpdateService
         Me.UpdateController.PublicKeyToken = resources.GetString("UpdateController.PublicKeyToken")
         Me.UpdateController.UpdateLocation = "http://updates.example/downloads/updates/MailConnect/"
         '

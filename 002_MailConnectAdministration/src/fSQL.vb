@@ -6,11 +6,11 @@ Imports System.Math
 
 Public Class fSQL
     ''' <summary>
-    ''' Handles the save button despite its name. It copies the connection string, query text and
-    ''' type index into fMain, so the item order of _txtType must match fMain._sqlType. The query is
-    ''' stored with its placeholders, not with the values typed during the test.
+    ''' Copies the connection string, query text and type index into fMain, so the item order of
+    ''' _txtType must match fMain._sqlType. The query is stored with its placeholders, not with the
+    ''' values typed during the test.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles _btnSave.Click
+    Private Sub _btnSave_Click(sender As Object, e As EventArgs) Handles _btnSave.Click
         fMain._sqlConnection.Text = _txtConnectionString.Text
         fMain._sqlQuery.Text = _txtQuery.Text
         fMain._sqlType.SelectedIndex = _txtType.SelectedIndex
