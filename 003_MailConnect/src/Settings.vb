@@ -42,9 +42,7 @@ Friend Class Settings
     ''' Returns "" when the setting is absent, so an absent setting and an empty value look the
     ''' same.
     ''' </summary>
-    Friend Function GetSetting(key As String, Optional sField As String = "General") As String
-
-        Dim sSection As String = sField
+    Friend Function GetSetting(key As String, Optional sSection As String = "General") As String
 
         Dim xmlDoc As XmlDocument = New XmlDocument
 
@@ -66,9 +64,8 @@ Friend Class Settings
     ''' The file is saved only when a node was removed. Otherwise it returns False and leaves the
     ''' file unchanged.
     ''' </summary>
-    Friend Function DeleteSetting(key As String, Optional sField As String = "General") As Boolean
+    Friend Function DeleteSetting(key As String, Optional sSection As String = "General") As Boolean
 
-        Dim sSection As String = sField
         Dim xmlDoc As XmlDocument = New XmlDocument
 
         xmlDoc.Load(configFileName)
@@ -88,9 +85,8 @@ Friend Class Settings
     ''' value="1"/&gt;&lt;/General&gt;. The section becomes an element name, so it must be a valid
     ''' XML name.
     ''' </summary>
-    Friend Sub SaveSetting(key As String, value As String, Optional sField As String = "General")
+    Friend Sub SaveSetting(key As String, value As String, Optional sSection As String = "General")
 
-        Dim sSection As String = sField
         Dim xmlDoc As XmlDocument = New XmlDocument
 
         xmlDoc.Load(configFileName)

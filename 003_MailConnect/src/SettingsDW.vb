@@ -47,7 +47,6 @@ Public Class SettingsDW
             sFile.Append("\")
             sFile.Append("DocuWare.Gapi.dll.settings")
         Dim sFilePath As String = sFile.ToString
-        sFilePath = sFile.ToString
 
         ' FileMode.Create truncates, so the whole file is replaced with the template below.
         Dim writer = New StreamWriter(File.Open(sFilePath, FileMode.Create))

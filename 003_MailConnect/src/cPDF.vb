@@ -28,7 +28,7 @@ Public Class cPDF
                ' Mid with InStrRev keeps the folder and its trailing backslash. For example,
                ' "C:\tmp\mail.htm" gives "C:\tmp\email_temp.pdf". The PDF is written to this
                ' temporary file first and then copied to email.pdf.
-               sPath = Mid(sFile, 1, InStrRev(sFile, "\")) & "email_temp." & "pdf"
+               sPath = Mid(sFile, 1, InStrRev(sFile, "\")) & "email_temp.pdf"
                oPdfConverter.SavePdfFromHtmlFileToFile(sFile, sPath)
                oPdfConverter = Nothing
 
@@ -44,24 +44,23 @@ Public Class cPDF
 
                Using oPdf As New Vintasoft.Pdf.PdfDocument(sPath)
                   'update pdf keywords
-                  Dim lang As String = oPdf.DocumentViewMode.ToString
                   If oPdf.EmbeddedFiles Is Nothing Then
                      oPdf.EmbeddedFiles = New Vintasoft.Pdf.Tree.PdfEmbeddedFileSpecificationDictionary(oPdf)
                   End If
 
                   ' The message file must already be in the same folder as the HTML file.
-                  Dim strInvoice As String = Mid(sFile, 1, InStrRev(sFile, "\")) & "email.msg"
-                  Dim pdfInvoiceXml As New Vintasoft.Pdf.Tree.PdfEmbeddedFile(oPdf, strInvoice)
-                  Dim pdfInvoiceSpec As New Vintasoft.Pdf.Tree.PdfEmbeddedFileSpecification(strInvoice, pdfInvoiceXml)
+                  Dim strMsgFile As String = Mid(sFile, 1, InStrRev(sFile, "\")) & "email.msg"
+                  Dim pdfMsgFile As New Vintasoft.Pdf.Tree.PdfEmbeddedFile(oPdf, strMsgFile)
+                  Dim pdfMsgSpec As New Vintasoft.Pdf.Tree.PdfEmbeddedFileSpecification(strMsgFile, pdfMsgFile)
 
                   ' isoLang 1 selects the English description. Any other value selects German.
-                  If isoLang = 1 Then
-                     pdfInvoiceSpec.Description = "Original Email Message"
+                  If isoLang = Language.English Then
+                     pdfMsgSpec.Description = "Original Email Message"
                   Else
-                     pdfInvoiceSpec.Description = "Original Email Nachricht"
+                     pdfMsgSpec.Description = "Original Email Nachricht"
                   End If
 
-                  oPdf.EmbeddedFiles.Add(pdfInvoiceSpec)
+                  oPdf.EmbeddedFiles.Add(pdfMsgSpec)
                   ' Changes are saved into sPath itself. Disposing the document releases the file
                   ' before it is copied and deleted.
                   oPdf.SaveChanges()

@@ -36,9 +36,7 @@ Public Class cSQL
          olecon.Open()
          If sQuery = "" Then Return strings
 
-         Dim sSQL As String
-         sSQL = sQuery
-         olecmd = New System.Data.OleDb.OleDbCommand(sSQL, olecon)
+         olecmd = New System.Data.OleDb.OleDbCommand(sQuery, olecon)
          AddValues(olecmd, sValues)
          oleReader = olecmd.ExecuteReader()
          count = 0
@@ -88,9 +86,7 @@ Public Class cSQL
          olecon.Open()
          If sQuery = "" Then Return strings
 
-         Dim sSQL As String
-         sSQL = sQuery
-         olecmd = New System.Data.Odbc.OdbcCommand(sSQL, olecon)
+         olecmd = New System.Data.Odbc.OdbcCommand(sQuery, olecon)
          AddValues(olecmd, sValues)
          oleReader = olecmd.ExecuteReader()
          count = 0
@@ -136,9 +132,7 @@ Public Class cSQL
          oleCon = New SqlClient.SqlConnection(sConn)
          oleCon.Open()
          If sQuery = "" Then Return strings
-         Dim sSQL As String
-         sSQL = sQuery
-         oleCmd = New SqlClient.SqlCommand(sSQL, oleCon)
+         oleCmd = New SqlClient.SqlCommand(sQuery, oleCon)
          AddValues(oleCmd, sValues)
          oleReader = oleCmd.ExecuteReader()
          count = 0
@@ -181,9 +175,7 @@ Public Class cSQL
          oleCon = New MySqlClient.MySqlConnection(sConn)
          oleCon.Open()
          If sQuery = "" Then Return strings
-         Dim sSQL As String
-         sSQL = sQuery
-         oleCmd = New MySqlClient.MySqlCommand(sSQL, oleCon)
+         oleCmd = New MySqlClient.MySqlCommand(sQuery, oleCon)
          AddValues(oleCmd, sValues)
          oleReader = oleCmd.ExecuteReader()
          count = 0

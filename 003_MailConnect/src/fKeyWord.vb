@@ -12,7 +12,7 @@ Public Class fKeyWord
       Dim sLang As String = "de"
       ' isoLang 1 selects English and other values German. The culture is set before
       ' InitializeComponent so resources load in that language.
-      If isoLang = "1" Then sLang = "en"
+      If isoLang = Language.English Then sLang = "en"
       My.Application.ChangeUICulture(sLang)
       Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo(sLang)
       Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo(sLang)

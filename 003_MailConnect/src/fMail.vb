@@ -20,7 +20,7 @@ Public Class fMail
       myMail = xMail
       myAddin = addin
       bLang = isoLang
-      If isoLang = 1 Then
+      If isoLang = Language.English Then
          _btnStore.Text = "Store"
          _btnClose.Text = "Close"
          _chkSelective.Text = "Selective lists"

@@ -12,7 +12,7 @@ Public Class fSelect
 
     Public Sub New(ByVal isoLang As Byte)
         ' isoLang 1 selects English and other values German.
-        If isoLang = 1 Then
+        If isoLang = Language.English Then
             lblText.Text = "Store the sent Email with the configuration:"
             btnCancel.Text = "Cancel"
         Else

@@ -212,9 +212,7 @@ Module mMAPI
         Dim senderEmail As Object = String.Empty
 
         Try
-            Dim properties As String = entry.Address
-
-            Dim recipient As Microsoft.Office.Interop.Outlook.Recipient = outlookApp.Session.CreateRecipient(properties)
+            Dim recipient As Microsoft.Office.Interop.Outlook.Recipient = outlookApp.Session.CreateRecipient(entry.Address)
             recipient.Resolve()
 
             If recipient.Resolved Then
@@ -412,16 +410,15 @@ Module mMAPI
                                 ' pointer at offset 8 + IntPtr.Size, in a 32-bit process the high
                                 ' 32 bits. For example, a value of &H0012345600000010 there gives a
                                 ' 16-byte entry ID at address &H00123456.
-                                Dim lpbEid As UInteger = CUInt(sval.Value And &HFFFFFFFFL)
+                                Dim cbEid As UInteger = CUInt(sval.Value And &HFFFFFFFFL)
                                 Dim lpEid As IntPtr = Marshal.ReadIntPtr(lpVal, 8 + IntPtr.Size)
 
                                 ' Open the entry ID provided by the ResolveName
-                                result = addrBook.OpenEntry(lpbEid, lpEid, IntPtr.Zero, 0, lpulObjType, lpResolvedObject)
+                                result = addrBook.OpenEntry(cbEid, lpEid, IntPtr.Zero, 0, lpulObjType, lpResolvedObject)
                                 If result = MAPI.S_OK Then
                                     Try
                                         result = MAPI.HrGetOneProp(lpResolvedObject, MAPI.PR_EMS_AB_PROXY_ADDRESSES, lpPropArray)
                                         If result = MAPI.S_OK Then
-                                            Dim pval As IntPtr = IntPtr.Zero
                                             sval = CType(Marshal.PtrToStructure(lpPropArray, GetType(SPropValue)), SPropValue)
                                             ' A multi-valued string holds an SLPSTRArray in the
                                             ' same way. The low 32 bits are the count and the
@@ -509,9 +506,9 @@ Module mMAPI
                                         ' Return. The caller owns the returned IAddrBook and must
                                         ' release it and then call MAPIUninitialize, as
                                         ' GetSMTPAddress does.
-                                        Dim int As Object = Marshal.GetObjectForIUnknown(lpAbObj)
-                                        If int IsNot Nothing Then
-                                            Return CType(int, IAddrBook)
+                                        Dim addrBookObject As Object = Marshal.GetObjectForIUnknown(lpAbObj)
+                                        If addrBookObject IsNot Nothing Then
+                                            Return CType(addrBookObject, IAddrBook)
                                         End If
                                     Finally
                                         Marshal.Release(lpAbObj)
@@ -564,7 +561,7 @@ Module mMAPI
 
             Try
                 ' The HRESULT is not checked, and a null lpPropArray is the only failure test.
-                Dim l As Integer = MAPI.HrGetOneProp(lpMAPIProp, uiPropertyTag, lpPropArray)
+                MAPI.HrGetOneProp(lpMAPIProp, uiPropertyTag, lpPropArray)
                 If lpPropArray = IntPtr.Zero Then Return ""
                 Dim sval As New SPropValue
                 sval = CType(Marshal.PtrToStructure(lpPropArray, sval.GetType()), SPropValue)

@@ -5,7 +5,7 @@ Imports System.Text
 Imports System.Windows.Forms.VisualStyles
 
 Module mMail
-    Public isoLang As Byte = 1
+    Public isoLang As Byte = Language.English
 
     ''' <summary>
     ''' The value of isoLang that selects English texts; any other value selects German.
@@ -344,9 +344,6 @@ Module mMail
                 aConfig._DeleteMail = aSetting.GetSetting("DELETEMAIL", "General").ToUpper.Contains("TRUE")
                 aConfig._StripMail = aSetting.GetSetting("STRIPMAIL", "General").ToUpper.Contains("TRUE")
 
-                aConfig._DeleteMail = aSetting.GetSetting("DELETEMAIL", "General").ToUpper.Contains("TRUE")
-                aConfig._StripMail = aSetting.GetSetting("STRIPMAIL", "General").ToUpper.Contains("TRUE")
-
                 aConfig._DoneMailPrefix = aSetting.GetSetting("MARKMAIL", "General")
 
                 aConfig._ShowOnlyOkCLose = aSetting.GetSetting("OKCLOSEONLY", "General").ToUpper.Contains("TRUE")
@@ -562,7 +559,7 @@ Module mMail
                         aField._IsOnlySelectList = aSetting.GetSetting("ONLYSELECTLIST", "myField" & FieldEntry).ToUpper.Contains("TRUE")
                         ' Code 50 on either property forces the field to be read-only and not
                         ' selective, and READONLY is then not read.
-                        If aField._ValueMailProp = 50 Or aField._ValueMailPropSent = 50 Then
+                        If aField._ValueMailProp = GetMailPropertyValue.DocuWare_Idx Or aField._ValueMailPropSent = GetMailPropertyValue.DocuWare_Idx Then
                             aField._IsReadOnly = True
                             aField._IsNotSelektiv = True
                         Else
@@ -666,7 +663,7 @@ Module mMail
         End Select
 
         Try
-            cLogger.log("Culture=" & sLang.ToString)
+            cLogger.log("Culture=" & sLang)
             ' Writes under MailConnect3 only when that per-user key existed. Otherwise it creates
             ' or updates MailConnect.
             My.Computer.Registry.CurrentUser.CreateSubKey(sRegopath).SetValue("Language", CStr(isoLang), Microsoft.Win32.RegistryValueKind.String)

@@ -13,7 +13,7 @@ Module mSMTP
         ' ones that are non-zero. The early returns below still pass through that block.
         Dim lpData As IntPtr = IntPtr.Zero
         Dim lpMAPIProp As IntPtr = IntPtr.Zero
-        Dim pIMAPIProp As IntPtr = IntPtr.Zero
+        Dim lpUnknown As IntPtr = IntPtr.Zero
         Dim mapiInit As Boolean = False
 
         Try
@@ -21,13 +21,13 @@ Module mSMTP
             mapiInit = (MAPI.MAPIInitialize(IntPtr.Zero) = MAPI.S_OK)
 
             'get interface of mail
-            pIMAPIProp = Marshal.GetIUnknownForObject(oMAPIObject)
+            lpUnknown = Marshal.GetIUnknownForObject(oMAPIObject)
 
             'query for mapiprop interface
             Dim guid As New Guid(MAPI.IID_IMAPIProp)
             ' A successful QueryInterface adds a second reference, held in lpMAPIProp. That
-            ' pointer is released on its own, apart from pIMAPIProp.
-            Dim nRes As Integer = Marshal.QueryInterface(pIMAPIProp, guid, lpMAPIProp)
+            ' pointer is released on its own, apart from lpUnknown.
+            Dim nRes As Integer = Marshal.QueryInterface(lpUnknown, guid, lpMAPIProp)
             If nRes <> MAPI.S_OK Then
                 Return ""
             End If
@@ -65,8 +65,8 @@ Module mSMTP
                 Marshal.Release(lpMAPIProp)
             End If
 
-            If pIMAPIProp <> IntPtr.Zero Then
-                Marshal.Release(pIMAPIProp)
+            If lpUnknown <> IntPtr.Zero Then
+                Marshal.Release(lpUnknown)
             End If
 
             If mapiInit Then MAPI.MAPIUninitialize()

@@ -145,7 +145,7 @@ Module myDocuWare
         cLogger.log("Get Dialog")
         If serviceCon Is Nothing Then Connect()
         If bOrgFailed Then
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("Your license code is only valid for usage with the DocuWare organization: " & licOrg)
             Else
                 TopMostMsgBox.Show("Der Lizenzschlüssel erlaubt nur Verbindungen zur DocuWare Organisation: " & licOrg)
@@ -183,7 +183,7 @@ Module myDocuWare
         Dim myCult = mMail.myCult
 
         If bOrgFailed Then
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("Your license code is only valid for uasage with the DocuWare organization: " & licOrg)
             Else
                 TopMostMsgBox.Show("Der Lizenzschlüssel erlaubt nur Verbindungen zur DocuWare Organisation: " & licOrg)
@@ -199,15 +199,15 @@ Module myDocuWare
                             Vintasoft.Imaging.ImagingGlobalSettings.RegisterPdfReader("<VINTASOFT_PDF_READER_LICENSE_KEY>")
                             Vintasoft.Imaging.ImagingGlobalSettings.RegisterPdfWriter("<VINTASOFT_PDF_WRITER_LICENSE_KEY>")
                             Using tf As New Vintasoft.Imaging.Codecs.Tiff.TiffFile(sfile)
-                                Dim encodeOne As New Vintasoft.Imaging.Codecs.TiffEncoder(True)
-                                Dim encodeOOne As New Vintasoft.Imaging.Codecs.TiffEncoder(False)
-                                encodeOne.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
-                                encodeOOne.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
+                                Dim firstPageEncoder As New Vintasoft.Imaging.Codecs.TiffEncoder(True)
+                                Dim nextPageEncoder As New Vintasoft.Imaging.Codecs.TiffEncoder(False)
+                                firstPageEncoder.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
+                                nextPageEncoder.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.GroupFaxT6
                                 For l As Integer = 0 To tf.Pages.Count - 1
                                     If l = 0 Then
-                                        tf.Pages(l).Save(sfile & ".tmp", encodeOne)
+                                        tf.Pages(l).Save(sfile & ".tmp", firstPageEncoder)
                                     Else
-                                        tf.Pages(l).Save(sfile & ".tmp", encodeOOne)
+                                        tf.Pages(l).Save(sfile & ".tmp", nextPageEncoder)
                                     End If
                                 Next
 
@@ -244,11 +244,10 @@ Module myDocuWare
             Try
                 cLogger.log("Connecting to FC")
 
-                Dim cIndexHelp As DocuWareFields = cIndex
                 Dim fc As FileCabinet = serviceCon.GetFileCabinet(_currentConfig._myGUID)
                 If fc Is Nothing Then
 
-                    If isoLang = 1 Then
+                    If isoLang = Language.English Then
                         TopMostMsgBox.Show("The filecabinet could not be opened")
                     Else
                         TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -271,7 +270,7 @@ Module myDocuWare
                         If wbID.ToLower.StartsWith("b_") = False Then wbID = "b_" & wbID
                         Dim wb As FileCabinet = serviceCon.GetFileCabinet(wbID)
                         If wb Is Nothing Then
-                            If isoLang = 1 Then
+                            If isoLang = Language.English Then
                                 TopMostMsgBox.Show("The WebBasket could not be opened")
                             Else
                                 TopMostMsgBox.Show("Der WebBriefkorb konnte nicht geöffnet werden")
@@ -285,7 +284,7 @@ Module myDocuWare
                     Dim doc As Document = New Document()
                     Dim indexFields As List(Of DocumentIndexField) = New List(Of DocumentIndexField)()
                     Dim currentUserInfo As UserInfo = serviceCon.Organizations(0).GetUserInfoFromUserInfoRelation()
-                    For Each dwField As DocuWareField In cIndexHelp
+                    For Each dwField As DocuWareField In cIndex
                         cLogger.log($"{dwField._FieldName}:{ dwField._FieldValue}")
                         If dwField._FieldValue <> "" Then
                             Dim fieldDef As FileCabinetField = Nothing
@@ -298,41 +297,39 @@ Module myDocuWare
 
                             If fieldDef Is Nothing Then
                                 cLogger.log($"No field {dwField._FieldName} in the file cabinet")
-                            ElseIf fieldDef.DWFieldType = 0 Then
+                            ElseIf fieldDef.DWFieldType = DWFieldType.Text Then
                                 'string
                                 Try
-                                    indexFields.Add(DocumentIndexField.Create(fieldDef.DBFieldName, Mid(Trim(dwField._FieldValue), 1, fieldDef.Length).ToString()))
+                                    indexFields.Add(DocumentIndexField.Create(fieldDef.DBFieldName, Mid(Trim(dwField._FieldValue), 1, fieldDef.Length)))
                                 Catch ex As Exception
                                     cLogger.log(ex.Message)
                                 End Try
-                            ElseIf fieldDef.DWFieldType = 2 Then
+                            ElseIf fieldDef.DWFieldType = DWFieldType.Memo Then
                                 'memo
                                 Try
-                                    indexFields.Add(DocumentIndexField.Create(fieldDef.DBFieldName, dwField._FieldValue.ToString()))
+                                    indexFields.Add(DocumentIndexField.Create(fieldDef.DBFieldName, dwField._FieldValue))
                                 Catch ex As Exception
                                     cLogger.log(ex.Message)
                                 End Try
-                            ElseIf fieldDef.DWFieldType = 3 Then
+                            ElseIf fieldDef.DWFieldType = DWFieldType.[Date] Then
                                 cLogger.log("DWFieldType.Date")
 
 
                                 Try
-                                    Dim datumText = dwField._FieldValue
-                                    indexFields.Add(DocumentIndexField.CreateDate(fieldDef.DBFieldName, DateTime.Parse(datumText, myCult)))
+                                    indexFields.Add(DocumentIndexField.CreateDate(fieldDef.DBFieldName, DateTime.Parse(dwField._FieldValue, myCult)))
                                 Catch ex As Exception
                                     cLogger.log(ex.Message)
                                 End Try
-                            ElseIf fieldDef.DWFieldType = 6 Then
+                            ElseIf fieldDef.DWFieldType = DWFieldType.DateTime Then
                                 cLogger.log("DWFieldType.DateTime")
 
                                 Try
-                                    Dim datumText = dwField._FieldValue
-                                    indexFields.Add(DocumentIndexField.Create(fieldDef.DBFieldName, DateTime.Parse(datumText, myCult).ToUniversalTime))
+                                    indexFields.Add(DocumentIndexField.Create(fieldDef.DBFieldName, DateTime.Parse(dwField._FieldValue, myCult).ToUniversalTime))
                                 Catch ex As Exception
                                     cLogger.log(ex.Message)
                                 End Try
 
-                            ElseIf fieldDef.DWFieldType = 1 Then
+                            ElseIf fieldDef.DWFieldType = DWFieldType.[Integer] Then
                                 'integer
 
                                 Try
@@ -342,7 +339,7 @@ Module myDocuWare
                                 Catch ex As Exception
                                     cLogger.log(ex.Message)
                                 End Try
-                            ElseIf fieldDef.DWFieldType = 4 Then
+                            ElseIf fieldDef.DWFieldType = DWFieldType.Keywords Then
                                 ' keywords
 
                                 Try
@@ -386,7 +383,7 @@ Module myDocuWare
                     ElseIf serviceCon.ServiceDescription.Version.StartsWith("6.9.") And Not fcToBeUsed.IsBasket Then
                         'ältere, unterstützte Version < 6.10
                         cLogger.log("Uploading with upload to fc <6.10")
-                        udoc = DirectCast(_currentConfig._DialogDefS, DialogInfo).UploadDocument(doc, flz.ToArray())
+                        udoc = _currentConfig._DialogDefS.UploadDocument(doc, flz.ToArray())
                     Else
 
                         If createLog Then
@@ -398,7 +395,7 @@ Module myDocuWare
 
                         If Not fcToBeUsed.IsBasket Then
                             cLogger.log("Uploading with easyupload to fc")
-                            udoc = DirectCast(_currentConfig._DialogDefS, DialogInfo).EasyUploadDocument(flz.ToArray(), doc)
+                            udoc = _currentConfig._DialogDefS.EasyUploadDocument(flz.ToArray(), doc)
                         Else
                             cLogger.log("Uploading with easyupload to wb")
                             udoc = fcToBeUsed.EasyUploadDocument(flz.ToArray(), doc)
@@ -436,7 +433,7 @@ Module myDocuWare
         Try
             Dim fc As FileCabinet = serviceCon.GetFileCabinet(_currentConfig._myGUID)
             If fc Is Nothing Then
-                If isoLang = 1 Then
+                If isoLang = Language.English Then
                     TopMostMsgBox.Show("The filecabinet could not be opened")
                 Else
                     TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -457,7 +454,7 @@ Module myDocuWare
                     If wbID.ToLower.StartsWith("b_") = False Then wbID = "b_" & wbID
                     Dim wb As FileCabinet = serviceCon.GetFileCabinet(wbID)
                     If wb Is Nothing Then
-                        If isoLang = 1 Then
+                        If isoLang = Language.English Then
                             TopMostMsgBox.Show("The WebBasket could not be opened")
                         Else
                             TopMostMsgBox.Show("Der WebBriefkorb konnte nicht geöffnet werden")
@@ -553,8 +550,8 @@ Module myDocuWare
             Dim pdfImages = New Vintasoft.Imaging.ImageCollection()
 
             ' create a Vintasoft Tiff encoder without compression
-            Dim g4Encoder = New Vintasoft.Imaging.Codecs.TiffEncoder()
-            g4Encoder.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.None
+            Dim tiffEncoder = New Vintasoft.Imaging.Codecs.TiffEncoder()
+            tiffEncoder.Settings.Compression = Vintasoft.Imaging.Codecs.Tiff.TiffCompression.None
 
             Dim pdfTemporaryFile = New IO.FileInfo(pdfFile)
             ' add PDF file to collection
@@ -569,10 +566,10 @@ Module myDocuWare
                     IO.File.Delete(tiffTemporaryFile)
                 End If
                 ' save current PDF page as Tiff file
-                pdfImages(pageNumber).Save(tiffTemporaryFile, g4Encoder)
+                pdfImages(pageNumber).Save(tiffTemporaryFile, tiffEncoder)
                 nPdfPages.Add(tiffTemporaryFile)
             Next pageNumber
-            g4Encoder.Dispose()
+            tiffEncoder.Dispose()
             pdfImages.ClearAndDisposeItems()
             pdfImages.Dispose()
             IO.File.Delete(pdfFile)
@@ -653,7 +650,7 @@ Module myDocuWare
         Connect()
         If bOrgFailed Then
 
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("Your license code is only valid for uasage with the DocuWare organization: " & licOrg)
             Else
                 TopMostMsgBox.Show("Der Lizenzschlüssel erlaubt nur Verbindungen zur DocuWare Organisation: " & licOrg)
@@ -665,7 +662,7 @@ Module myDocuWare
                 Dim fc As FileCabinet = serviceCon.GetFileCabinet(_currentConfig._myGUID)
                 cLogger.log("2")
                 If fc Is Nothing Then
-                    If isoLang = 1 Then
+                    If isoLang = Language.English Then
                         TopMostMsgBox.Show("The filecabinet could not be opened")
                     Else
                         TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -710,7 +707,7 @@ Module myDocuWare
     Friend Function Open(sGuid As String, sField As String, sValue As String) As String
         Connect()
         If bOrgFailed Then
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("Your license code is only valid for usage with the DocuWare organization: " & licOrg)
             Else
                 TopMostMsgBox.Show("Der Lizenzschlüssel erlaubt nur Verbindungen zur DocuWare Organisation: " & licOrg)
@@ -724,7 +721,7 @@ Module myDocuWare
                 End If
                 Dim fc As FileCabinet = serviceCon.GetFileCabinet(fcId)
                 If fc Is Nothing Then
-                    If isoLang = 1 Then
+                    If isoLang = Language.English Then
                         TopMostMsgBox.Show("The filecabinet could not be opened")
                     Else
                         TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -768,7 +765,7 @@ Module myDocuWare
 
     Friend Function OpenDocID(sGuid As String, sDocID As String) As String
         If sDocID = "WebBasket" Then
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("The document was stored in a WebBasket and can not be opened directly")
             Else
                 TopMostMsgBox.Show("Das Dokument wurde in einem WebBriefkorb gespeichert und kann daher nicht direkt geöffnet werden")
@@ -777,7 +774,7 @@ Module myDocuWare
         Else
             Connect()
             If bOrgFailed Then
-                If isoLang = 1 Then
+                If isoLang = Language.English Then
                     TopMostMsgBox.Show("Your license code is only valid for usage with the DocuWare organization: " & licOrg)
                 Else
                     TopMostMsgBox.Show("Der Lizenzschlüssel erlaubt nur Verbindungen zur DocuWare Organisation: " & licOrg)
@@ -798,7 +795,7 @@ Module myDocuWare
                     End If
                     Dim fc As FileCabinet = serviceCon.GetFileCabinet(FcId)
                     If fc Is Nothing Then
-                        If isoLang = 1 Then
+                        If isoLang = Language.English Then
                             TopMostMsgBox.Show("The filecabinet could not be opened")
                         Else
                             TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -838,7 +835,7 @@ Module myDocuWare
 
     Friend Function GetRegEx(sField As String) As String
         If serviceCon.GetFileCabinet(_currentConfig._myGUID) Is Nothing Then
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("The filecabinet could not be opened")
             Else
                 TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -864,7 +861,7 @@ Module myDocuWare
 
     Friend Function GetRegExError(sField As String) As String
         If serviceCon.GetFileCabinet(_currentConfig._myGUID) Is Nothing Then
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("The filecabinet could not be opened")
             Else
                 TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -896,7 +893,7 @@ Module myDocuWare
 
             Dim fc As FileCabinet = serviceCon.GetFileCabinet(_currentConfig._myGUID)
             If fc Is Nothing Then
-                If isoLang = 1 Then
+                If isoLang = Language.English Then
                     TopMostMsgBox.Show("The filecabinet could not be opened")
                 Else
                     TopMostMsgBox.Show("Das Archiv konnte nicht geöffnet werden")
@@ -951,7 +948,7 @@ Module myDocuWare
                 Return sList
             End If
         Catch ex As Exception
-            TopMostMsgBox.Show("Error creating the selectionlist: " & ex.Message.ToString)
+            TopMostMsgBox.Show("Error creating the selectionlist: " & ex.Message)
             Return sList
         End Try
     End Function

@@ -25,7 +25,7 @@ Partial Public Class mySettingsPage
     ''' The fourth F11 in a row reveals the _doLog button. The counter is not reset afterwards, so
     ''' later presses keep it visible.
     ''' </summary>
-    Private Sub mySettingsPage_KeyDown(sender As Object, e As KeyEventArgs) Handles _sPathBox.KeyDown
+    Private Sub _sPathBox_KeyDown(sender As Object, e As KeyEventArgs) Handles _sPathBox.KeyDown
         If e.KeyCode = Keys.F11 Then
             pressCount += 1
             If pressCount > 3 Then
@@ -101,7 +101,7 @@ Partial Public Class mySettingsPage
 
     End Sub
 
-    Private Sub _btnSelctFolder_Click(sender As Object, e As EventArgs) Handles _btnSelectFolder.Click
+    Private Sub _btnSelectFolder_Click(sender As Object, e As EventArgs) Handles _btnSelectFolder.Click
         If FolderBrowserDialog.ShowDialog() = DialogResult.Cancel Then
             Exit Sub
         End If
@@ -124,7 +124,7 @@ Partial Public Class mySettingsPage
 
         Catch
         End Try
-        If isoLang = 1 Then
+        If isoLang = Language.English Then
             TopMostMsgBox.Show("Please restart Outlook for your changes to take affect.")
         Else
             TopMostMsgBox.Show("Sie müssen Outlook neu starten, damit die Einstellungen wirksam werden.")
@@ -196,7 +196,7 @@ Partial Public Class mySettingsPage
             Catch
             End Try
 
-            If isoLang = 1 Then
+            If isoLang = Language.English Then
                 TopMostMsgBox.Show("Please restart Outlook for your changes to take affect")
             Else
                 TopMostMsgBox.Show("Bitte starten Sie Outlook neu um die Einstellungen zu aktivieren")
