@@ -39,18 +39,18 @@ Partial Public Class AddinModule
                     For Each folder As String In config._FoldersToMonitor
                         If bAbort Then Exit For
                         Try
-                            Dim osefolder = GetFolder(resolvePlacholderInFolder(folder))
-                            If osefolder IsNot Nothing Then
+                            Dim oFolder = GetFolder(resolvePlacholderInFolder(folder))
+                            If oFolder IsNot Nothing Then
                                 ' A False result from WorkFolder lets the user stop all further
                                 ' folders; answering No continues with the next one.
-                                If Not WorkFolder(osefolder, config._configGUID) Then
-                                    Dim cSrc = ""
-                                    If isoLang = 1 Then
-                                        cSrc = "Do you want to cancel the processing of monitored folders?"
+                                If Not WorkFolder(oFolder, config._configGUID) Then
+                                    Dim sMsg = ""
+                                    If isoLang = Language.English Then
+                                        sMsg = "Do you want to cancel the processing of monitored folders?"
                                     Else
-                                        cSrc = "Wollen Sie die Verarbeitung der Überwachten Ordner abbrechen?"
+                                        sMsg = "Wollen Sie die Verarbeitung der Überwachten Ordner abbrechen?"
                                     End If
-                                    If TopMostMsgBox.Show(cSrc, "MailConnect", MessageBoxButtons.YesNo) = DialogResult.Yes Then
+                                    If TopMostMsgBox.Show(sMsg, "MailConnect", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                                         bAbort = True
                                     End If
                                 End If
@@ -157,8 +157,6 @@ Partial Public Class AddinModule
             Dim dlg As New fProgress
             Try
                 Application.UseWaitCursor = True
-                Dim ov As String = Me.OutlookApp.Version.ToString
-
                 If Me.HostMajorVersion >= 14 Then
                     Call mMail.SetCurrentConfig(Me.AdxRibbonDropDown1.Items(Me.AdxRibbonDropDown1.SelectedItemIndex).AsRibbonItem.Caption)
                 Else

@@ -464,25 +464,25 @@ FinishMail:
                                 End If
 
                                 Dim stextAdd As New StringBuilder
-                                Dim smm As String = ""
-                                Dim smmH As String = ""
-                                Dim smmurl As String = ""
+                                Dim sFooter As String = ""
+                                Dim sFooterLinkHtml As String = ""
+                                Dim sFooterLinkText As String = ""
                                 If mMail.isoLang = MailConnect.mMail.Language.English Then
 
                                     ' The footer carries the configuration name, storedDocIDMSG
                                     ' and the current time in the local format.
-                                    smm = "Stored with MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
+                                    sFooter = "Stored with MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
                                     If sWebClientURL <> "" Then
-                                        smmurl = smmurl & vbNewLine & vbNewLine & "To open click here: " & sWebClientURL
-                                        smmH = smmH & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "To open click here" & "</a>"
+                                        sFooterLinkText = sFooterLinkText & vbNewLine & vbNewLine & "To open click here: " & sWebClientURL
+                                        sFooterLinkHtml = sFooterLinkHtml & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "To open click here" & "</a>"
                                     End If
 
                                 Else
 
-                                    smm = "Archiviert mit MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
+                                    sFooter = "Archiviert mit MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
                                     If sWebClientURL <> "" Then
-                                        smmurl = smmurl & vbNewLine & vbNewLine & "Zum Öffnen hier klicken: " & sWebClientURL
-                                        smmH = smmH & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "Zum Öffnen hier klicken" & "</a>"
+                                        sFooterLinkText = sFooterLinkText & vbNewLine & vbNewLine & "Zum Öffnen hier klicken: " & sWebClientURL
+                                        sFooterLinkHtml = sFooterLinkHtml & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "Zum Öffnen hier klicken" & "</a>"
                                     End If
 
                                 End If
@@ -545,20 +545,20 @@ FinishMail:
 
                                     End Try
                                     Try
-                                        ' smm is set in both language branches, so the body is
+                                        ' sFooter is set in both language branches, so the body is
                                         ' always extended at this point. Removed-attachment lines
                                         ' go on top and the archive footer goes at the bottom.
-                                        If stextAdd.ToString <> "" Or smm <> "" Then
+                                        If stextAdd.ToString <> "" Or sFooter <> "" Then
                                             If xMail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
                                                 ' In HTML the line breaks of the removed-attachment
                                                 ' list become <br>, and the footer gets a clickable
                                                 ' link. The plain-text body gets the raw URL
                                                 ' instead.
-                                                xMail.HTMLBody = Replace(stextAdd.ToString, vbNewLine, "<br>") & "<br>" & xMail.HTMLBody & "<br>" & smm & smmH
+                                                xMail.HTMLBody = Replace(stextAdd.ToString, vbNewLine, "<br>") & "<br>" & xMail.HTMLBody & "<br>" & sFooter & sFooterLinkHtml
 
                                             Else
 
-                                                xMail.Body = stextAdd.ToString & vbNewLine & xMail.Body & vbNewLine & smm & smmurl
+                                                xMail.Body = stextAdd.ToString & vbNewLine & xMail.Body & vbNewLine & sFooter & sFooterLinkText
                                             End If
                                         End If
 
@@ -569,12 +569,12 @@ FinishMail:
 
                                 Else
                                     Try
-                                        If smm <> "" Then
+                                        If sFooter <> "" Then
                                             If xMail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
-                                                xMail.HTMLBody = xMail.HTMLBody & "<br>" & smm & smmH
+                                                xMail.HTMLBody = xMail.HTMLBody & "<br>" & sFooter & sFooterLinkHtml
 
                                             Else
-                                                xMail.Body = xMail.Body & vbNewLine & smm & smmurl
+                                                xMail.Body = xMail.Body & vbNewLine & sFooter & sFooterLinkText
                                             End If
                                         End If
                                         xMail.Save()
@@ -828,23 +828,23 @@ FinishMail:
                                 End If
 
                                 Dim stextAdd As New StringBuilder
-                                Dim smm As String = ""
-                                Dim smmH As String = ""
-                                Dim smmurl As String = ""
+                                Dim sFooter As String = ""
+                                Dim sFooterLinkHtml As String = ""
+                                Dim sFooterLinkText As String = ""
                                 If mMail.isoLang = MailConnect.mMail.Language.English Then
 
-                                    smm = "Stored with MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
+                                    sFooter = "Stored with MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
                                     If sWebClientURL <> "" Then
-                                        smmurl = smmurl & vbNewLine & vbNewLine & "To open click here: " & sWebClientURL
-                                        smmH = smmH & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "To open click here" & "</a>"
+                                        sFooterLinkText = sFooterLinkText & vbNewLine & vbNewLine & "To open click here: " & sWebClientURL
+                                        sFooterLinkHtml = sFooterLinkHtml & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "To open click here" & "</a>"
                                     End If
 
                                 Else
 
-                                    smm = "Archiviert mit MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
+                                    sFooter = "Archiviert mit MailConnect" & " (" & mMail._currentConfig._configName & ") " & "DocID " & mMail.storedDocIDMSG & " - " & Now
                                     If sWebClientURL <> "" Then
-                                        smmurl = smmurl & vbNewLine & vbNewLine & "Zum Öffnen hier klicken: " & sWebClientURL
-                                        smmH = smmH & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "Zum Öffnen hier klicken" & "</a>"
+                                        sFooterLinkText = sFooterLinkText & vbNewLine & vbNewLine & "Zum Öffnen hier klicken: " & sWebClientURL
+                                        sFooterLinkHtml = sFooterLinkHtml & " - " & "<a href=" & """" & sWebClientURL & """" & ">" & "Zum Öffnen hier klicken" & "</a>"
                                     End If
 
                                 End If
@@ -902,14 +902,14 @@ FinishMail:
                                         End Try
 
                                     Next
-                                    If stextAdd.ToString <> "" Or smm <> "" Then
+                                    If stextAdd.ToString <> "" Or sFooter <> "" Then
                                         Try
 
                                             If xMail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
-                                                xMail.HTMLBody = Replace(stextAdd.ToString, vbNewLine, "<br>") & "<br>" & xMail.HTMLBody & "<br>" & smm & smmH
+                                                xMail.HTMLBody = Replace(stextAdd.ToString, vbNewLine, "<br>") & "<br>" & xMail.HTMLBody & "<br>" & sFooter & sFooterLinkHtml
                                             Else
 
-                                                xMail.Body = stextAdd.ToString & vbNewLine & xMail.Body & vbNewLine & smm & smmurl
+                                                xMail.Body = stextAdd.ToString & vbNewLine & xMail.Body & vbNewLine & sFooter & sFooterLinkText
                                             End If
                                         Catch ex As Exception
                                             If mMail._dL Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
@@ -921,13 +921,13 @@ FinishMail:
                                     xMail.Save()
 
                                 Else
-                                    If smm <> "" Then
+                                    If sFooter <> "" Then
                                         Try
                                             If xMail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
 
-                                                xMail.HTMLBody = xMail.HTMLBody & "<br>" & smm & smmH
+                                                xMail.HTMLBody = xMail.HTMLBody & "<br>" & sFooter & sFooterLinkHtml
                                             Else
-                                                xMail.Body = xMail.Body & vbNewLine & smm & smmurl
+                                                xMail.Body = xMail.Body & vbNewLine & sFooter & sFooterLinkText
                                             End If
 
                                         Catch ex As Exception

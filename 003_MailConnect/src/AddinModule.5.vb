@@ -20,27 +20,27 @@ Partial Public Class AddinModule
 
         cLogger.log("SaveEmail - start")
 
-        Dim Start As String = ""
+        Dim myTempDir As String = ""
 
         Try
             mMail._FilesToSave.Clear()
 
-            ' With one argument Path.Combine just returns the joined string. Start must end in a
-            ' backslash because file names are appended to it by plain concatenation.
-            Start = Path.Combine(Path.GetTempPath & "MailConnect\")
+            ' With one argument Path.Combine just returns the joined string. myTempDir must end in
+            ' a backslash because file names are appended to it by plain concatenation.
+            myTempDir = Path.Combine(Path.GetTempPath & "MailConnect\")
 
-            cLogger.log("Temppath: " & Start)
+            cLogger.log("Temppath: " & myTempDir)
 
             Try
 
                 ' Removes leftovers of an earlier run. Failure, such as the folder not existing
                 ' yet, is only logged.
-                Directory.Delete(Start, True)
+                Directory.Delete(myTempDir, True)
             Catch ex As Exception
                 cLogger.log("Could not delete temp " & ex.Message)
             End Try
             Try
-                Directory.CreateDirectory(Start)
+                Directory.CreateDirectory(myTempDir)
             Catch ex As Exception
                 cLogger.log("Could not create temp " & ex.Message)
             End Try
@@ -59,8 +59,8 @@ Partial Public Class AddinModule
                         Case 0
                             'nur als msg
                             styp = Outlook.OlSaveAsType.olMSG
-                            xomail.SaveAs(Start & "email.msg", styp)
-                            mMail._FilesToSave.Add(Start & "email.msg")
+                            xomail.SaveAs(myTempDir & "email.msg", styp)
+                            mMail._FilesToSave.Add(myTempDir & "email.msg")
                         Case 1
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
@@ -69,10 +69,10 @@ Partial Public Class AddinModule
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
-                            xomail.SaveAs(Start & UniqueName & "email.html", styp)
+                            xomail.SaveAs(myTempDir & UniqueName & "email.html", styp)
                             Dim PDF As New cPDF
-                            PDF.ConvertPDF(Start & UniqueName & "email.html", False, False)
-                            mMail._FilesToSave.Add(Start & "email.pdf")
+                            PDF.ConvertPDF(myTempDir & UniqueName & "email.html", False, False)
+                            mMail._FilesToSave.Add(myTempDir & "email.pdf")
                         Case 2
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
@@ -81,16 +81,16 @@ Partial Public Class AddinModule
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
-                            xomail.SaveAs(Start & UniqueName & "email.html", styp)
+                            xomail.SaveAs(myTempDir & UniqueName & "email.html", styp)
                             Dim PDF As New cPDF
-                            PDF.ConvertPDF(Start & UniqueName & "email.html", True, False)
-                            mMail._FilesToSave.Add(Start & "email.pdf")
+                            PDF.ConvertPDF(myTempDir & UniqueName & "email.html", True, False)
+                            mMail._FilesToSave.Add(myTempDir & "email.pdf")
                         Case 3
                             'msg und pdf
                             styp = Outlook.OlSaveAsType.olMSG
                             ' The MSG is written before the body is converted below, so it keeps
                             ' the original body format.
-                            xomail.SaveAs(Start & "email.msg", styp)
+                            xomail.SaveAs(myTempDir & "email.msg", styp)
                             ' In outlook MSG dokumente sind die Url verlinkungen gelöscht
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
@@ -98,10 +98,10 @@ Partial Public Class AddinModule
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
-                            xomail.SaveAs(Start & UniqueName & "email.html", styp)
+                            xomail.SaveAs(myTempDir & UniqueName & "email.html", styp)
                             Dim PDF As New cPDF
-                            PDF.ConvertPDF(Start & UniqueName & "email.html", False, True)
-                            mMail._FilesToSave.Add(Start & "email.pdf")
+                            PDF.ConvertPDF(myTempDir & UniqueName & "email.html", False, True)
+                            mMail._FilesToSave.Add(myTempDir & "email.pdf")
                     End Select
                     mMail.wasEmailStored = True
                 End If
@@ -117,16 +117,16 @@ Partial Public Class AddinModule
                     Dim filename1 As String = ""
                     Try
                         ' GetFileName drops any directory part of the attachment name, so the
-                        ' target stays inside Start.
+                        ' target stays inside myTempDir.
                         Dim attachFileName As String = Path.GetFileName(CStr(xomail.Attachments(attachcounter).FileName))
-                        filename1 = Start & attachFileName
+                        filename1 = myTempDir & attachFileName
 
                         ' Names clash only within this run because the folder was wiped. If
                         ' "a.pdf" exists, "1_a.pdf" is tried, then "2_a.pdf", and so on.
                         If File.Exists(filename1) Then
                             Dim cnt As Integer = 1
                             While File.Exists(filename1)
-                                filename1 = Start & cnt & "_" & attachFileName
+                                filename1 = myTempDir & cnt & "_" & attachFileName
                                 cnt += 1
                             End While
                         End If
@@ -171,7 +171,7 @@ Partial Public Class AddinModule
                     Catch ex3 As Exception
                         If mMail._dL Then cLogger.log(ex3.StackTrace & vbCrLf & ex3.Message)
                         If Not mMail.SuperSilent Then
-                            Dim dummy = TopMostMsgBox.Show("Save Attachment Error - " & ex3.Message)
+                            TopMostMsgBox.Show("Save Attachment Error - " & ex3.Message)
                         End If
                         mMail._FilesToSave.Clear()
                         Return False
@@ -212,7 +212,7 @@ Partial Public Class AddinModule
                     Catch ex2 As Exception
                         If mMail._dL Then cLogger.log(ex2.StackTrace & vbCrLf & ex2.Message)
                         If Not mMail.SuperSilent Then
-                            Dim dummy = TopMostMsgBox.Show("Save Attachment Error - " & ex2.Message)
+                            TopMostMsgBox.Show("Save Attachment Error - " & ex2.Message)
                         End If
                     End Try
                 Next
@@ -227,8 +227,8 @@ Partial Public Class AddinModule
                         Case 0
                             'nur als msg
                             styp = Outlook.OlSaveAsType.olMSG
-                            xomail.SaveAs(Start & "email.msg", styp)
-                            mMail._FilesToSave.Add(Start & "email.msg")
+                            xomail.SaveAs(myTempDir & "email.msg", styp)
+                            mMail._FilesToSave.Add(myTempDir & "email.msg")
                         Case 1
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
@@ -237,10 +237,10 @@ Partial Public Class AddinModule
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
-                            xomail.SaveAs(Start & UniqueName & "email.html", styp)
+                            xomail.SaveAs(myTempDir & UniqueName & "email.html", styp)
                             Dim PDF As New cPDF
-                            PDF.ConvertPDF(Start & UniqueName & "email.html", False, False)
-                            mMail._FilesToSave.Add(Start & "email.pdf")
+                            PDF.ConvertPDF(myTempDir & UniqueName & "email.html", False, False)
+                            mMail._FilesToSave.Add(myTempDir & "email.pdf")
                         Case 2
                             'nur als html
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
@@ -249,14 +249,14 @@ Partial Public Class AddinModule
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
-                            xomail.SaveAs(Start & UniqueName & "email.html", styp)
+                            xomail.SaveAs(myTempDir & UniqueName & "email.html", styp)
                             Dim PDF As New cPDF
-                            PDF.ConvertPDF(Start & UniqueName & "email.html", True, False)
-                            mMail._FilesToSave.Add(Start & "email.pdf")
+                            PDF.ConvertPDF(myTempDir & UniqueName & "email.html", True, False)
+                            mMail._FilesToSave.Add(myTempDir & "email.pdf")
                         Case 3
                             'msg und pdf
                             styp = Outlook.OlSaveAsType.olMSG
-                            xomail.SaveAs(Start & "email.msg", styp)
+                            xomail.SaveAs(myTempDir & "email.msg", styp)
                             ' In outlook MSG dokumente sind die Url verlinkungen gelöscht
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                                 xomail.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
@@ -264,10 +264,10 @@ Partial Public Class AddinModule
                                 xomail.Save()
                             End If
                             styp = Outlook.OlSaveAsType.olHTML
-                            xomail.SaveAs(Start & UniqueName & "email.html", styp)
+                            xomail.SaveAs(myTempDir & UniqueName & "email.html", styp)
                             Dim PDF As New cPDF
-                            PDF.ConvertPDF(Start & UniqueName & "email.html", False, True)
-                            mMail._FilesToSave.Add(Start & "email.pdf")
+                            PDF.ConvertPDF(myTempDir & UniqueName & "email.html", False, True)
+                            mMail._FilesToSave.Add(myTempDir & "email.pdf")
                     End Select
                     mMail.wasEmailStored = True
                 End If
@@ -276,7 +276,6 @@ Partial Public Class AddinModule
 
             ' When nothing was exported, nothing is stored and False is returned.
             If mMail._FilesToSave.Count < 1 Then
-                Dim dummy = mMail.isoLang
                 Return False
             End If
             ' checkmultitiff vor errechnen der größe in StoreGAPI!
@@ -292,14 +291,14 @@ Partial Public Class AddinModule
         Catch ex As Exception
             If mMail._dL Then cLogger.log(ex.StackTrace & vbCrLf & ex.Message)
             If Not mMail.SuperSilent Then
-                Dim dummy = TopMostMsgBox.Show("Save Email Error - " & ex.Message)
+                TopMostMsgBox.Show("Save Email Error - " & ex.Message)
             End If
             mMail._FilesToSave.Clear()
             Return False
         Finally
             Try
                 ' Temp files are removed on every exit path, and cleanup errors are ignored.
-                CleanFolder(Start)
+                CleanFolder(myTempDir)
             Catch ex As Exception
 
             End Try

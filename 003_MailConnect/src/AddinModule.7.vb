@@ -9,20 +9,20 @@ Partial Public Class AddinModule
 
     ''' <summary>
     ''' Files one mail item and, if configured, each attachment as a separate store call. Returns
-    ''' False only when an exception escapes. The StoreGAPI outcome is kept in j and is not part of
-    ''' the return value.
+    ''' False only when an exception escapes. The StoreGAPI outcome is kept in bStored and is not
+    ''' part of the return value.
     ''' </summary>
     Friend Function SaveMailSingle(ByVal xomail As Object) As Boolean
         Dim i As Integer = 0
 
-        Dim j As Boolean = False
+        Dim bStored As Boolean = False
         Dim myTempDir As String = ""
         Try
             Thread.Sleep(500)
             _FilesToSave.Clear()
             ' Combine with a single element returns that element. The trailing backslash lets file
             ' names be appended by plain concatenation.
-            myTempDir = System.IO.Path.Combine(New String() {System.IO.Path.GetTempPath() & "MailConnect\"})
+            myTempDir = Path.Combine(Path.GetTempPath() & "MailConnect\")
             log("Temppath: " & myTempDir)
             Try
                 ' Clears files left from an earlier run so the collision check below starts empty.
@@ -62,8 +62,8 @@ Partial Public Class AddinModule
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
                             xomail.SaveAs(myTempDir & myUniqueName & "email.html", olSave)
-                            Dim target As New cPDF
-                            target.ConvertPDF(myTempDir & myUniqueName & "email.html", False, False)
+                            Dim PDF As New cPDF
+                            PDF.ConvertPDF(myTempDir & myUniqueName & "email.html", False, False)
                             _FilesToSave.Add(myTempDir & "email.pdf")
                         Case 2
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
@@ -73,8 +73,8 @@ Partial Public Class AddinModule
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
                             xomail.SaveAs(myTempDir & myUniqueName & "email.html", olSave)
-                            Dim target As New cPDF
-                            target.ConvertPDF(myTempDir & myUniqueName & "email.html", True, False)
+                            Dim PDF As New cPDF
+                            PDF.ConvertPDF(myTempDir & myUniqueName & "email.html", True, False)
                             _FilesToSave.Add(myTempDir & "email.pdf")
                         Case 3
                             olSave = Outlook.OlSaveAsType.olMSG
@@ -86,8 +86,8 @@ Partial Public Class AddinModule
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
                             xomail.SaveAs(myTempDir & myUniqueName & "email.html", olSave)
-                            Dim target As New cPDF
-                            target.ConvertPDF(myTempDir & myUniqueName & "email.html", False, True)
+                            Dim PDF As New cPDF
+                            PDF.ConvertPDF(myTempDir & myUniqueName & "email.html", False, True)
                             _FilesToSave.Add(myTempDir & "email.pdf")
                     End Select
 
@@ -96,7 +96,7 @@ Partial Public Class AddinModule
                     i += 1
                     ' The third argument is True for the mail document and False for attachment
                     ' documents.
-                    j = StoreGAPI(_FilesToSave.ToArray(GetType(String)), _currentConfig.myFields, True)
+                    bStored = StoreGAPI(_FilesToSave.ToArray(GetType(String)), _currentConfig.myFields, True)
                 End If
             End If
             Dim myAttachMentOK As New ArrayList
@@ -121,18 +121,18 @@ Partial Public Class AddinModule
                                 myNum += 1
                             End While
                         End If
-                        Dim myAttachSizeOK As Boolean
+                        Dim myAttachTooSmall As Boolean
                         ' And binds tighter than Or, so this reads (pattern enabled And pattern
                         ' not empty) Or minimum size set. Neither operator short-circuits.
                         If _currentConfig._UseAttachmentSearchPattern And _currentConfig._AttachmentSearchPattern <> "" Or _currentConfig._minAttachSize > 0 Then
-                            myAttachSizeOK = False
+                            myAttachTooSmall = False
 
                             ' Here True means the attachment is smaller than the minimum and is
                             ' skipped. The setting is multiplied by 1000, so 5 means 5000 bytes.
                             If _currentConfig._minAttachSize > 0 And xomail.Attachments(myIndex).Size < _currentConfig._minAttachSize * 1000 Then
-                                myAttachSizeOK = True
+                                myAttachTooSmall = True
                             End If
-                            If myAttachSizeOK = False Then
+                            If myAttachTooSmall = False Then
 
                                 If Not (_currentConfig._UseAttachmentSearchPattern And _currentConfig._AttachmentSearchPattern <> "") OrElse myCompare(xomail.Attachments(myIndex).DisplayName, _currentConfig._AttachmentSearchPattern) Then
                                     xomail.Attachments(myIndex).SaveAsFile(aName)
@@ -190,16 +190,16 @@ Partial Public Class AddinModule
                     If _FilesToSave.Count > 0 Then
                         If StoreGAPI(_FilesToSave.ToArray(GetType(String)), _currentConfig.myFields, False) Then
 
-                            ' Once a store has been counted and j is False, j stays False. A
-                            ' success sets j to True only when no store was counted before or the
-                            ' earlier result was True.
-                            If i > 0 And j = False Then
-                                j = False
+                            ' Once a store has been counted and bStored is False, bStored stays
+                            ' False. A success sets bStored to True only when no store was counted
+                            ' before or the earlier result was True.
+                            If i > 0 And bStored = False Then
+                                bStored = False
                             Else
-                                j = True
+                                bStored = True
                             End If
                         Else
-                            j = False
+                            bStored = False
 
                         End If
                     End If
@@ -231,8 +231,8 @@ Partial Public Class AddinModule
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
                             xomail.SaveAs(myTempDir & myUniqueName & "email.html", olSave)
-                            Dim target As New cPDF
-                            target.ConvertPDF(myTempDir & myUniqueName & "email.html", False, False)
+                            Dim PDF As New cPDF
+                            PDF.ConvertPDF(myTempDir & myUniqueName & "email.html", False, False)
                             _FilesToSave.Add(myTempDir & "email.pdf")
                         Case 2
                             If xomail.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
@@ -242,8 +242,8 @@ Partial Public Class AddinModule
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
                             xomail.SaveAs(myTempDir & myUniqueName & "email.html", olSave)
-                            Dim target As New cPDF
-                            target.ConvertPDF(myTempDir & myUniqueName & "email.html", True, False)
+                            Dim PDF As New cPDF
+                            PDF.ConvertPDF(myTempDir & myUniqueName & "email.html", True, False)
                             _FilesToSave.Add(myTempDir & "email.pdf")
                         Case 3
                             olSave = Outlook.OlSaveAsType.olMSG
@@ -255,15 +255,15 @@ Partial Public Class AddinModule
                             End If
                             olSave = Outlook.OlSaveAsType.olHTML
                             xomail.SaveAs(myTempDir & myUniqueName & "email.html", olSave)
-                            Dim target As New cPDF
-                            target.ConvertPDF(myTempDir & myUniqueName & "email.html", False, True)
+                            Dim PDF As New cPDF
+                            PDF.ConvertPDF(myTempDir & myUniqueName & "email.html", False, True)
                             _FilesToSave.Add(myTempDir & "email.pdf")
                     End Select
 
                     wasEmailStored = True
 
                     i += 1
-                    j = StoreGAPI(_FilesToSave.ToArray(GetType(String)), _currentConfig.myFields, True)
+                    bStored = StoreGAPI(_FilesToSave.ToArray(GetType(String)), _currentConfig.myFields, True)
                 End If
             End If
         Catch ex As Exception

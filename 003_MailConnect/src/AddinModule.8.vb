@@ -17,66 +17,66 @@ Partial Public Class AddinModule
     ''' </summary>
     Private Function BuildIndex() As Boolean
         Try
-            Dim DoneXEvents As Integer = 0
-            For Each i As DocuWareField In _currentConfig.myFields
-                cLogger.log(i._FieldName)
+            Dim iMailProp As Integer = 0
+            For Each myField As DocuWareField In _currentConfig.myFields
+                cLogger.log(myField._FieldName)
                 ' With _KeepValues off, each field starts empty, so a field with no source ends up
                 ' blank instead of keeping the previous mail's value.
-                If _currentConfig._KeepValues = False Then i._FieldValue = ""
+                If _currentConfig._KeepValues = False Then myField._FieldValue = ""
                 ' Sent mail uses the separate sent-mail property code, so one field can hold,
                 ' e.g., the recipient for sent mail and the sender for received mail.
                 If _MailWasSent = True Then
-                    DoneXEvents = i._ValueMailPropSent
+                    iMailProp = myField._ValueMailPropSent
                 Else
-                    DoneXEvents = i._ValueMailProp
+                    iMailProp = myField._ValueMailProp
                 End If
                 ' A code above zero selects a mail property. Codes missing from the Select leave
                 ' the value as it stood, cleared or kept. Zero falls through to the fixed value.
-                If DoneXEvents > 0 Then
-                    cLogger.log(DoneXEvents)
-                    Select Case DoneXEvents
+                If iMailProp > 0 Then
+                    cLogger.log(iMailProp)
+                    Select Case iMailProp
                         Case 1
-                            i._FieldValue = _MailUser
+                            myField._FieldValue = _MailUser
                         Case 2
-                            i._FieldValue = _MailUserAddress
+                            myField._FieldValue = _MailUserAddress
                         Case 3
-                            i._FieldValue = _MailSubject
+                            myField._FieldValue = _MailSubject
                         Case 4
-                            i._FieldValue = _MailSentOn
+                            myField._FieldValue = _MailSentOn
                         Case 5
-                            i._FieldValue = _MailReceivedTime
+                            myField._FieldValue = _MailReceivedTime
                         Case 6
-                            i._FieldValue = _MailSenderAddress
+                            myField._FieldValue = _MailSenderAddress
                         Case 7
-                            i._FieldValue = _MailTo
+                            myField._FieldValue = _MailTo
                         Case 8
-                            i._FieldValue = _MailCC
+                            myField._FieldValue = _MailCC
                         Case 9
-                            i._FieldValue = _MailBody
+                            myField._FieldValue = _MailBody
                         Case 10
-                            i._FieldValue = _MailCompany
+                            myField._FieldValue = _MailCompany
                         Case 11
-                            i._FieldValue = _MailName
+                            myField._FieldValue = _MailName
                         Case 12
-                            i._FieldValue = _MailSenderName
-                        Case 19 : i._FieldValue = _MailFolder
-                        Case 50 : i._FieldValue = _MailMD5
-                        Case 60 : i._FieldValue = myDocuWare.ShortUser
-                        Case 61 : i._FieldValue = myDocuWare.LongUser
-                        Case 70 : i._FieldValue = _UniqueID
+                            myField._FieldValue = _MailSenderName
+                        Case 19 : myField._FieldValue = _MailFolder
+                        Case GetMailPropertyValue.DocuWare_Idx : myField._FieldValue = _MailMD5
+                        Case 60 : myField._FieldValue = myDocuWare.ShortUser
+                        Case 61 : myField._FieldValue = myDocuWare.LongUser
+                        Case 70 : myField._FieldValue = _UniqueID
 
                         Case 91
-                            i._FieldValue = ""
+                            myField._FieldValue = ""
                         Case 92
-                            i._FieldValue = ""
+                            myField._FieldValue = ""
                         Case 93
-                            i._FieldValue = ""
+                            myField._FieldValue = ""
                     End Select
 
-                ElseIf i._ValueFixed <> "" Then
+                ElseIf myField._ValueFixed <> "" Then
 
-                    Dim FixedValue As String = i._ValueFixed
-                    Dim FixedValueSent As String = i._ValueFixedSent
+                    Dim FixedValue As String = myField._ValueFixed
+                    Dim FixedValueSent As String = myField._ValueFixedSent
 
                     ' "FOLDER#n" takes the n-th zero-based segment of _MailFullPath split on "\".
                     ' For "A\B\C", "FOLDER#1" gives "B". A non-numeric or out-of-range n yields
@@ -102,18 +102,18 @@ Partial Public Class AddinModule
                     ' The sent variant applies only when it is non-empty and the mail was sent;
                     ' otherwise the ordinary fixed value is used.
                     If FixedValueSent = "" Then
-                        i._FieldValue = FixedValue
+                        myField._FieldValue = FixedValue
                     ElseIf _MailWasSent = True Then
-                        i._FieldValue = FixedValueSent
+                        myField._FieldValue = FixedValueSent
                     Else
-                        i._FieldValue = FixedValue
+                        myField._FieldValue = FixedValue
                     End If
                 ElseIf _currentConfig._KeepValues = False Then
-                    i._FieldValue = ""
+                    myField._FieldValue = ""
                 End If
-                cLogger.log(i._FieldValue)
+                cLogger.log(myField._FieldValue)
             Next
-            Dim ASF As Boolean = False
+            Dim bSubjectFieldFound As Boolean = False
             Try
                 ' All three subject settings must be set, or the subject is not searched.
                 If _currentConfig._SubjectKeyField <> "" And _currentConfig._SubjectKeyStart <> "" And _currentConfig._SubjectKeyEnd <> "" Then
@@ -129,10 +129,10 @@ Partial Public Class AddinModule
                         Dim intLength As Integer = InStr(intStart, _MailSubject, _currentConfig._SubjectKeyEnd) - intStart
                         Dim FieldContent As String = Mid(_MailSubject, intStart, intLength)
 
-                        For Each i As DocuWareField In _currentConfig.myFields
-                            If i._FieldName = _currentConfig._SubjectKeyField Then
-                                i._FieldValue = FieldContent
-                                ASF = True
+                        For Each myField As DocuWareField In _currentConfig.myFields
+                            If myField._FieldName = _currentConfig._SubjectKeyField Then
+                                myField._FieldValue = FieldContent
+                                bSubjectFieldFound = True
                                 Exit For
                             End If
 
@@ -141,22 +141,22 @@ Partial Public Class AddinModule
                         ' A key field not in the configuration is appended as a plain text field.
                         ' Because it is added to the configuration's own list, later calls find it
                         ' by name and overwrite it.
-                        If Not ASF = True Then
-                            Dim ADF As New DocuWareField
-                            ADF._FieldLabel = "SubjectKeyField"
-                            ADF._FieldName = _currentConfig._SubjectKeyField
-                            ADF._fieldType = DWFieldType.Text
-                            ADF._FieldValue = FieldContent
-                            ADF._IsDate = False
-                            ADF._IsKeyWord = False
-                            ADF._IsMustBeFilled = False
-                            ADF._IsNotSelektiv = True
-                            ADF._IsOnlySelectList = False
-                            ADF._IsReadOnly = False
-                            ADF._IsSelective = False
-                            ADF._IsStorageMask = False
-                            ADF._SQLConnection = ""
-                            _currentConfig.myFields.Add(ADF)
+                        If Not bSubjectFieldFound = True Then
+                            Dim newField As New DocuWareField
+                            newField._FieldLabel = "SubjectKeyField"
+                            newField._FieldName = _currentConfig._SubjectKeyField
+                            newField._fieldType = DWFieldType.Text
+                            newField._FieldValue = FieldContent
+                            newField._IsDate = False
+                            newField._IsKeyWord = False
+                            newField._IsMustBeFilled = False
+                            newField._IsNotSelektiv = True
+                            newField._IsOnlySelectList = False
+                            newField._IsReadOnly = False
+                            newField._IsSelective = False
+                            newField._IsStorageMask = False
+                            newField._SQLConnection = ""
+                            _currentConfig.myFields.Add(newField)
                         End If
                     End If
                 End If
@@ -175,7 +175,7 @@ Partial Public Class AddinModule
                     Dim AllBodyKeyEnds() As String = Split(_currentConfig._BodyKeyEnd, ";")
                     cLogger.log("Found " & AllBodyKeyFields.Length & " BodyKeyFields to search for")
                     For i As Integer = 0 To AllBodyKeyFields.Length - 1
-                        Dim BodyASF As Boolean = False
+                        Dim bBodyFieldFound As Boolean = False
                         ' Each entry has its own Try. If a start or end list is shorter than the
                         ' field list, only the entries without a partner fail and are skipped.
                         Try
@@ -188,29 +188,29 @@ Partial Public Class AddinModule
                                     Dim intLength As Integer = InStr(intStart, _MailBody, AllBodyKeyEnds(i)) - intStart
                                     Dim FieldContent As String = Mid(_MailBody, intStart, intLength)
 
-                                    For Each j As DocuWareField In _currentConfig.myFields
-                                        If j._FieldName = AllBodyKeyFields(i) Then
-                                            j._FieldValue = FieldContent
-                                            BodyASF = True
+                                    For Each myField As DocuWareField In _currentConfig.myFields
+                                        If myField._FieldName = AllBodyKeyFields(i) Then
+                                            myField._FieldValue = FieldContent
+                                            bBodyFieldFound = True
                                             Exit For
                                         End If
                                     Next
-                                    If Not BodyASF = True Then
-                                        Dim ADF As New DocuWareField
-                                        ADF._FieldLabel = "BodyKeyField"
-                                        ADF._FieldName = AllBodyKeyFields(i)
-                                        ADF._fieldType = DWFieldType.Text
-                                        ADF._FieldValue = FieldContent
-                                        ADF._IsDate = False
-                                        ADF._IsKeyWord = False
-                                        ADF._IsMustBeFilled = False
-                                        ADF._IsNotSelektiv = True
-                                        ADF._IsOnlySelectList = False
-                                        ADF._IsReadOnly = False
-                                        ADF._IsSelective = False
-                                        ADF._IsStorageMask = False
-                                        ADF._SQLConnection = ""
-                                        _currentConfig.myFields.Add(ADF)
+                                    If Not bBodyFieldFound = True Then
+                                        Dim newField As New DocuWareField
+                                        newField._FieldLabel = "BodyKeyField"
+                                        newField._FieldName = AllBodyKeyFields(i)
+                                        newField._fieldType = DWFieldType.Text
+                                        newField._FieldValue = FieldContent
+                                        newField._IsDate = False
+                                        newField._IsKeyWord = False
+                                        newField._IsMustBeFilled = False
+                                        newField._IsNotSelektiv = True
+                                        newField._IsOnlySelectList = False
+                                        newField._IsReadOnly = False
+                                        newField._IsSelective = False
+                                        newField._IsStorageMask = False
+                                        newField._SQLConnection = ""
+                                        _currentConfig.myFields.Add(newField)
                                     End If
                                 End If
 
@@ -263,9 +263,7 @@ Partial Public Class AddinModule
                     SetCurrentConfig(AdxCommandBarDropDownList1.Text)
                 End If
 
-                Dim aitem As Object = Nothing
                 cLogger.log("Set mail item")
-                aitem = item
                 cLogger.log("Check if internal")
                 If _currentConfig._SkipInternal = True Then
 
@@ -278,7 +276,7 @@ Partial Public Class AddinModule
 
                     Try
 
-                        GetMailValues(aitem)
+                        GetMailValues(item)
 
                         If _MailUserAddress.Contains("@") = False Then Exit Sub
                         Dim SendDomain As String = "@" & Split(_MailUserAddress, "@")(1).ToUpper
@@ -294,7 +292,6 @@ Partial Public Class AddinModule
                 End If
 
                 Dim myCFG As New ArrayList
-                Dim SELCFG As String = ""
 
                 cLogger.log("Check if store on send")
                 ' Candidates are every configuration with _StoreOnSend, not just the selected one.
@@ -350,9 +347,9 @@ Partial Public Class AddinModule
                     ElseIf myCFG.Count = 1 Then
                         ' With exactly one candidate the user only confirms. With none, nothing is
                         ' archived.
-                        Dim texter As String = ""
+                        Dim sMsg As String = ""
                         cLogger.log("Show message")
-                        If isoLang = 1 Then texter = "Store the sent Email?" Else texter = "Wollen Sie die gesendete Email archivieren?"
+                        If isoLang = Language.English Then sMsg = "Store the sent Email?" Else sMsg = "Wollen Sie die gesendete Email archivieren?"
                         cLogger.log("Create form")
                         ' The form is only a topmost owner for the MessageBox.
                         Dim fakeform As New Form
@@ -360,7 +357,7 @@ Partial Public Class AddinModule
                         fakeform.BringToFront()
                         fakeform.TopMost = True
                         cLogger.log("Ask user")
-                        If MessageBox.Show(fakeform, texter, "MailConnect", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+                        If MessageBox.Show(fakeform, sMsg, "MailConnect", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                             cLogger.log("Select config")
                             If OutlookApp.Version.StartsWith("14") Or OutlookApp.Version.StartsWith("15") Or OutlookApp.Version.StartsWith("16") Then
                                 For i2 As Integer = 0 To AdxRibbonDropDown1.Items.Count - 1
@@ -406,7 +403,7 @@ Partial Public Class AddinModule
 
                 End Try
                 cLogger.log("Process mail")
-                ProcessMail(aitem, 1, 1, False)
+                ProcessMail(item, 1, 1, False)
 
             Catch ex As System.Exception
                 If _dL = True Then cLogger.log(ex.StackTrace & vbNewLine & ex.Message)
@@ -447,7 +444,7 @@ Partial Public Class AddinModule
             If OutlookApp.Version.StartsWith("11") = False Then
                 Dim categories As Microsoft.Office.Interop.Outlook.Categories = OutlookApp.GetNamespace("MAPI").Categories
                 Dim newCategoryName As String = ""
-                If isoLang = 1 Then
+                If isoLang = Language.English Then
                     newCategoryName = "Stored with MailConnect"
                 Else
                     newCategoryName = "Archiviert mit MailConnect"
@@ -488,11 +485,11 @@ Partial Public Class AddinModule
 
                         If myFld IsNot Nothing Then
                             cLogger.log("### Füge Überwachung hinzu für Ordner: " & myFld.Name.ToString)
-                            Dim rsh As FolderAction = New FolderAction(Me)
+                            Dim folderWatcher As FolderAction = New FolderAction(Me)
                             ' The third argument extends monitoring to subfolders when the
                             ' configuration asks for it.
-                            rsh.ConnectTo(myFld, True, co._monitorSubFolders)
-                            AddHandler rsh.NewItemAdded2, AddressOf NewItemInFolder
+                            folderWatcher.ConnectTo(myFld, True, co._monitorSubFolders)
+                            AddHandler folderWatcher.NewItemAdded2, AddressOf NewItemInFolder
                             bHasFoldersToMonitor = True
                             If co._CheckFoldersOnStartup = True Then
                                 ' Once the user chooses to cancel, startup processing is skipped
@@ -504,25 +501,25 @@ Partial Public Class AddinModule
                                     ' cancel.
                                     If WorkFolder(myFld, co._configGUID) = False Then
                                         'Auto Processing failed
-                                        Dim satxt As String = ""
-                                        If isoLang = 1 Then
-                                            satxt = "Do you want to cancel the processing of monitored folders?"
+                                        Dim sMsg As String = ""
+                                        If isoLang = Language.English Then
+                                            sMsg = "Do you want to cancel the processing of monitored folders?"
                                         Else
-                                            satxt = "Wollen Sie die Verarbeitung der Überwachten Ordner abbrechen?"
+                                            sMsg = "Wollen Sie die Verarbeitung der Überwachten Ordner abbrechen?"
                                         End If
-                                        If TopMostMsgBox.Show(satxt, "MailConnect", MessageBoxButtons.YesNo) = DialogResult.Yes Then
+                                        If TopMostMsgBox.Show(sMsg, "MailConnect", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                                             bCheckFolders = True
                                         End If
                                     End If
                                 End If
                             End If
-                        ElseIf isoLang = 1 Then
+                        ElseIf isoLang = Language.English Then
                             If SuperSilent = False Then
-                                TopMostMsgBox.Show("The following folder is set to be monitored but does not exist in your Outlook profile:" & vbNewLine & Chr(34) & folderpath & Chr(34) & vbNewLine & "Please check your settings")
+                                TopMostMsgBox.Show("The following folder is set to be monitored but does not exist in your Outlook profile:" & vbNewLine & ControlChars.Quote & folderpath & ControlChars.Quote & vbNewLine & "Please check your settings")
                             End If
                         Else
                             If SuperSilent = False Then
-                                TopMostMsgBox.Show("Der folgende Ordner soll überwacht werden, wurde aber in Ihrem Outlook Profil nicht gefunden:" & vbNewLine & Chr(34) & folderpath & Chr(34) & vbNewLine & "Bitte überprüfen Sie Ihre Einstellungen")
+                                TopMostMsgBox.Show("Der folgende Ordner soll überwacht werden, wurde aber in Ihrem Outlook Profil nicht gefunden:" & vbNewLine & ControlChars.Quote & folderpath & ControlChars.Quote & vbNewLine & "Bitte überprüfen Sie Ihre Einstellungen")
                             End If
                         End If
                     Catch ex As System.Exception
@@ -538,9 +535,9 @@ Partial Public Class AddinModule
                 Dim F As Microsoft.Office.Interop.Outlook.MAPIFolder = Nothing
                 F = OutlookApp.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail)
                 If Not F Is Nothing Then
-                    Dim rsh As FolderAction = New FolderAction(Me)
-                    rsh.ConnectTo(F, True)
-                    AddHandler rsh.NewItemAdded2, AddressOf NewItemInFolder
+                    Dim folderWatcher As FolderAction = New FolderAction(Me)
+                    folderWatcher.ConnectTo(F, True)
+                    AddHandler folderWatcher.NewItemAdded2, AddressOf NewItemInFolder
                     bHasFolderToStoreSent = True
                 End If
             End If
@@ -562,10 +559,9 @@ Partial Public Class AddinModule
 
                 ctl.FaceID = 2116
                 ctl.Style = AddinExpress.MSO.ADXMsoButtonStyle.adxMsoButtonIconAndCaption
-                ctl.Temporary = True
                 ctl.UpdateCounter = 5
 
-                If isoLang = 1 Then
+                If isoLang = Language.English Then
                     ctl.Caption = "Monitored folders"
                 Else
                     ctl.Caption = "Überwachte Ordner"

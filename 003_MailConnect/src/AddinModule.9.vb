@@ -270,16 +270,13 @@ Partial Public Class AddinModule
                                     Dim msg As String = ""
                                     Dim xSender As String = getSender(item)
 
-                                    If isoLang = 1 Then
+                                    If isoLang = Language.English Then
                                         msg = "You have received a configuration Message for MailConnect from " & xSender & vbNewLine & "The Message does not contain a valid authentication key authenticating the sender." & vbNewLine & "Do you want to accept the settings from " & xSender
                                     Else
                                         msg = "Sie haben eine neue Konfigurationsmail für MailConnect von " & xSender & " empfangen." & vbNewLine & "Die Nachricht enthält jedoch keinen Identitäts Schlüssel für den Absender." & vbNewLine & "Wollen Sie die Einstellungen von " & xSender & " trotzdem akzeptieren?"
 
                                     End If
-                                    Dim note As DialogResult
-                                    note = TopMostMsgBox.Show(msg, "MailConnect", MessageBoxButtons.YesNo)
-
-                                    If note = Windows.Forms.DialogResult.No Then
+                                    If TopMostMsgBox.Show(msg, "MailConnect", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
 
                                         Continue For
                                     End If
@@ -299,7 +296,7 @@ Partial Public Class AddinModule
                                         Try
                                             My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\MailConnect").SetValue("ConfigPath", s, Microsoft.Win32.RegistryValueKind.String)
 
-                                            If isoLang = 1 Then
+                                            If isoLang = Language.English Then
                                                 If SuperSilent = False Then TopMostMsgBox.Show("New settings for MailConnect were received. Please resart Outlook.")
 
                                             Else

@@ -359,7 +359,7 @@ Partial Public Class AddinModule
         End Try
         ' isoLang 1 selects English captions and any other value selects German. The reload button
         ' has no caption because ShowCaption is False.
-        If isoLang = 1 Then
+        If isoLang = Language.English Then
             AdxCommandBarButton1.Caption = "Store"
             AdxCommandBarButton3.Caption = "Refresh"
             AdxCommandBarButton2.Caption = "Open"
@@ -449,7 +449,7 @@ Partial Public Class AddinModule
 
 
                 Dim rItem As New ADXRibbonItem
-                If isoLang = 1 Then
+                If isoLang = Language.English Then
                     AdxCommandBarDropDownList1.Items.Add("No configuration file found")
                     rItem.Caption = "No configuration file found"
                 Else
@@ -482,10 +482,9 @@ Partial Public Class AddinModule
                         cMenuItem.Temporary = True
                         cMenuItem.FaceID = 2116
                         cMenuItem.Style = AddinExpress.MSO.ADXMsoButtonStyle.msoButtonIconAndCaption
-                        cMenuItem.Temporary = True
                         cMenuItem.UpdateCounter = 5
-                        cMenuItem.Caption() = aC._configName
-                        cMenuItem.Tag() = 1
+                        cMenuItem.Caption = aC._configName
+                        cMenuItem.Tag = 1
                         If is2013 Then
                             ' Creating the button in components ties its lifetime to the module
                             ' container. A fresh GUID keeps each Id unique.

@@ -56,7 +56,7 @@ Public Class fMail
    End Sub
 
    Private Function T(ByVal sEnglish As String, ByVal sGerman As String) As String
-      If bLang = 1 Then Return sEnglish
+      If bLang = Language.English Then Return sEnglish
       Return sGerman
    End Function
 
